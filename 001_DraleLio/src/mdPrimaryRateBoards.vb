@@ -1,0 +1,24 @@
+Class mdPrimaryRateBoards
+	Public m_nMax As Double
+	Private Sub Class_Initialize_Renamed()
+		Select Case m_nCabinetUpgrade
+			Case 1, 2, 3
+				m_nMax = 3
+			Case 4, 5, 6, 7, 8, 9, 10, 11
+				m_nMax = 4
+		End Select
+	End Sub
+	Public Sub New()
+		MyBase.New()
+		Class_Initialize_Renamed()
+	End Sub
+	
+	Function Update() As String
+		
+		' Unlike most settings, this overwrites any stored value, larger ones included, so no note
+		' is returned.
+		MetaDatabase.m_rs.Fields("primary_rate_boards").Value = m_nMax
+		Update = ""
+		
+	End Function
+End Class
