@@ -7,7 +7,7 @@ Friend Class GenericTable
             ByRef dbDatabase As Access.Dao.Database, _
             ByRef lTaskId As Integer, _
             ByRef lFolderType As Integer, _
-            ByRef arrTaskData _
+            ByRef arrTaskData As Object _
         ) As Integer
 
         ' Any error, including an unknown task id, is caught and returned as its number instead of

@@ -7,7 +7,7 @@ Friend Class GroupList
             ByRef dbCurrent As Access.Dao.Database, _
             ByRef lTaskId As Integer, _
             ByRef nDeviceType As Short, _
-            ByRef arrTaskData _
+            ByRef arrTaskData As Object _
         ) As Integer
 
         On Error GoTo ErrHandler
@@ -45,7 +45,7 @@ ErrHandler:
         ( _
             ByRef dbDatabase As Access.Dao.Database, _
             ByRef nDeviceType As Short, _
-            ByRef arrTaskData _
+            ByRef arrTaskData As Object _
         )
 
         Dim lDeviceID As Integer
@@ -86,7 +86,7 @@ ErrHandler:
         ( _
             ByRef dbDatabase As Access.Dao.Database, _
             ByRef nDeviceType As Short, _
-            ByRef arrTaskData _
+            ByRef arrTaskData As Object _
         )
 
         ' Nothing in arrTaskData(2) has VarType vbObject, so it requests deletion; any other value

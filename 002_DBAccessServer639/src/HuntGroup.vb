@@ -7,7 +7,7 @@ Friend Class HuntGroup
             ByRef dbCurrent As Access.Dao.Database, _
             ByRef lTaskId As Integer, _
             ByRef nDeviceType As Short, _
-            ByRef arrTaskData _
+            ByRef arrTaskData As Object _
         ) As Integer
 
         On Error GoTo ErrHandler
@@ -43,7 +43,7 @@ ErrHandler:
         ( _
             ByRef dbDatabase As Access.Dao.Database, _
             ByRef nDeviceType As Short, _
-            ByRef arrTaskData _
+            ByRef arrTaskData As Object _
         )
 
         Dim lDeviceID As Integer
@@ -80,7 +80,7 @@ ErrHandler:
     Private Sub Change_QueryHuntGroups _
         ( _
             ByRef dbDatabase As Access.Dao.Database, _
-            ByRef arrTaskData _
+            ByRef arrTaskData As Object _
         )
 
         ' Nothing in arrTaskData(2) requests deletion; any other value is the new extension, which
