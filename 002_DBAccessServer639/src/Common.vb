@@ -320,6 +320,271 @@ Module Common
     ''' </summary>
     Public DAODBEngine_definst As DBEngine
 
+#Region " Task and folder enums "
+
+    ''' <summary>
+    ''' Task ids that DBServer.DoTask dispatches on. Each is the TASK_ number its handler acts on.
+    ''' kTaskGetDeviceSpecificSettings has no handler; TASK_ADD_GENERIC_UNIQUE_ORDER has no member.
+    ''' </summary>
+    Public Enum AcsTaskId
+        kTaskGetAllRecords = TASK_ALLOW_OFFICE_CODES
+        kTaskGetChangeRecords = TASK_RESTRICT_OFFICE_CODES
+        kTaskGetBoardData = TASK_MOVE_T1_CLOCK_REF_LINK
+        kTaskGetBoardIndex = TASK_ADD_BOARDS
+        kTaskGetBoardIndexByDescription = TASK_REMOVE_BOARDS
+        kTaskGetSpeedDialData = TASK_DELETE_SPEED_DIALS
+        kTaskGetLoginIDData = TASK_DELETE_ACCOUNT_CODES
+        kTaskGetCallRoutingData = TASK_ADD_CALL_ROUTING_ENTRIES
+        kTaskGetKeyMapData = TASK_ADD_KEY_MAPS
+        kTaskSaveKeyMapData = TASK_DELETE_KEY_MAPS
+        kTaskGetIPVCPhoneSetData = TASK_ADD_IP_CALL_CONFIGURATIONS
+        kTaskSaveIPVCPhoneSetData = TASK_DELETE_IP_CALL_CONFIGURATIONS
+        kTaskGetGatewayData = TASK_ADD_SIP_GATEWAYS
+        kTaskSaveGatewayData = TASK_DELETE_SIP_GATEWAYS
+        kTaskGetEchoCancellerConfigData = TASK_ADD_ECHO_CANCELLER_CONFIGURATIONS
+        kTaskSaveEchoCancellerConfigData = TASK_DELETE_ECHO_CANCELLER_CONFIGURATIONS
+        kTaskGetSpidDnTei = TASK_ADD_SPID_DN_TEI
+        kTaskSaveSpidDnTei = TASK_DELETE_SPID_DN_TEI
+        kTaskSaveNewOfficeData = TASK_ADD_USER_STEP_DEST
+        kTaskDeleteOfficeData = TASK_DELETE_USERS
+        kTaskGetOfficeData = TASK_DELETE_USER_STEP_DESTS
+        kTaskInitializeOfficeData = TASK_DELETE_USER_STEPS
+        kTaskSaveOfficeData = TASK_DELETE_USER_DESTINATIONS
+        kTaskInitializeData = TASK_ADD_GENERIC
+        kTaskSaveNewData = TASK_DELETE_GENERIC
+        kTaskGetAllScheduleNumbers = TASK_DELETE_GENERIC_UNIQUE_ORDER
+        kTaskGetBriPortData = TASK_ADD_BRI_PORT
+        kTaskSaveBriPortData = TASK_REMOVE_BRI_PORT
+        kTaskGetFTTData = TASK_ADD_T1_PORT
+        kTaskSaveFTTData = TASK_REMOVE_T1_PORT
+        kTaskGetT1PortData = TASK_CHANGE_T1_PORT_COUNT
+        kTaskSaveT1PortData = TASK_MOVE_T1_PORT
+        kTaskGetMailboxIndex = TASK_ADD_CASCADE_LEVEL
+        kTaskGetMailboxIndexByDescription = TASK_REMOVE_CASCADE_LEVEL
+        kTaskGetTrunkDescription = TASK_REORDER_EXT_ENTRIES
+        kTaskUpdateDeviceHWAddress = TASK_UPDATE_DEVICE_HW_ADDRESS
+        kTaskInsertDevice = TASK_ADD_DEVICES
+        kTaskDeleteDevice = TASK_CHANGE_EXTENSION
+        kTaskSaveDeviceData = TASK_CHANGE_MAILBOX_FIELDS
+        kTaskGetFirstDeviceOfClass = TASK_MOVE_DEVICES
+        kTaskGetChassisBoard = TASK_CONVERT_TO_IP_STATIONS
+        kTaskGetDeviceData = TASK_CONVERT_TO_ELDERIX_IP_ENDPOINT
+        kTaskGetAllCorIDs = TASK_CONVERT_TO_PHANTOMS
+        kTaskGetAllPilotNos = TASK_CONVERT_DIGITAL_TO_ELDERIX_IP_ENDPOINT
+        kTaskGetGlobalData = TASK_ENABLE_DEFAULT_VOICE_PROCESSOR
+        kTaskLogoff = TASK_RELEASE_DB
+        kTaskGetDeviceSpecificSettings = TASK_INIT_VB
+        kTaskGetMOHProfileData = TASK_ADD_MOH_PROFILES
+        kTaskSaveMOHProfileData = TASK_DELETE_MOH_PROFILES
+        kTaskGetMoHFileData = TASK_ADD_FILE_BASED_MOHS
+        kTaskSaveMoHFileData = TASK_DELETE_FILE_BASED_MOHS
+        kTaskInsertSystemAccount = TASK_ADD_SYSTEM_ACCOUNT
+        kTaskDeleteSystemAccount = TASK_DELETE_SYSTEM_ACCOUNT
+        kTaskGetScheduledConferenceData = TASK_ADD_CONFERENCE
+        kTaskSaveScheduledConferenceData = TASK_DELETE_CONFERENCE
+        kTaskInsertPhoneApplication = TASK_DELETE_PHONE_APPLICATION
+        kTaskDeletePhoneApplication = TASK_DELETE_PHONE_APPLICATION_PROFILE
+        kTaskInsertDHCPServer = TASK_DELETE_DHCP_IP_ADDRESS_RANGE
+        kTaskInsertIPConnection = TASK_DELETE_DHCP_STATIC_IP_ADDRESS
+        kTaskGetHostOfficeTimeZoneOffset = TASK_ADD_DHCP_OPTION
+        kTaskGetIPConnectionData = TASK_DELETE_DHCP_OPTION
+        kTaskSaveIPConnectionData = TASK_DELETE_ELDERIX_TAG
+        kTaskGetBoardRelatedIPConnectionSlots = TASK_DEFAULT_DHCP_SERVER_CONFIG
+    End Enum
+
+    ''' <summary>
+    ''' Folder types that DBServer.DoTask dispatches on. Each is the board or device type its
+    ''' handler expects; the AXSG areas outnumber the application types, so one repeats.
+    ''' </summary>
+    Public Enum FolderAreaCodes
+        kELDERIXBoardArea = BOARD_TYPE_OPTIONS
+        kLANBoardArea = BOARD_TYPE_IP_RESOURCE32
+        kModemPoolBoardArea = BOARD_TYPE_IP_RESOURCE_COMBO
+        kWANBoardArea = BOARD_TYPE_T1M2
+        kWSBoardArea = BOARD_TYPE_BRS
+        kDIPBoardArea = BOARD_TYPE_BRU
+        kDIPClockRTBoardArea = BOARD_TYPE_T1M
+        kPSTNBoardArea = BOARD_TYPE_BRS2
+        kIPResourceBoardArea = BOARD_TYPE_IP_RESOURCE
+        kAnalogPortArea = DEVICE_TYPE_PAGE_PORT
+        kZoneArea = DEVICE_TYPE_PAGE_ZONE
+        kAnalogTrunkArea = DEVICE_TYPE_LOOP_START
+        kAnalogTrunkCardArea = DEVICE_TYPE_GROUND_START
+        kCompassCircuitArea = DEVICE_TYPE_EM
+        kFaxCircuitArea = DEVICE_TYPE_DID
+        kXNETCircuitArea = DEVICE_TYPE_MFC
+        kDigitalTrunkArea = DEVICE_TYPE_BCHANNEL
+        kInterconnectedArea = DEVICE_TYPE_MGCP_GATEWAY_AND_ENDPOINT
+        kCDNetArea = DEVICE_TYPE_MGCP_ENDPOINT
+        kIPNETArea = DEVICE_TYPE_SIP_TRUNK
+        kDigitalStationArea = DEVICE_TYPE_KEYSET
+        kDigitalStationCardArea = DEVICE_TYPE_SINGLE_LINE
+        kDigitalPhoneArea = DEVICE_TYPE_IP_KEYSET
+        kSetDeviceArea = DEVICE_TYPE_IP_SINGLE_LINE
+        kDigitalDeskArea = DEVICE_TYPE_SIP_KEYSET
+        kProcessorStationArea = DEVICE_TYPE_PHANTOM
+        kCDVoiceProcessorStationArea = DEVICE_TYPE_IP_SOFTPHONE
+        kLegacyEncorePhoneSetArea = DEVICE_TYPE_ELDERIX_IP_ENDPOINT
+        kReceptionStationArea = DEVICE_TYPE_UCA_SOFTPHONE
+        kVoiceMailPortArea = DEVICE_TYPE_LOCAL_MAILBOX
+        kAutoAttendantPortArea = DEVICE_TYPE_OFF_NODE_MAILBOX
+        kVoiceProcessorPortArea = DEVICE_TYPE_EXTENSION_ID
+        kHuntGroupArea = DEVICE_TYPE_HUNT_GROUP
+        kAgentIDArea = DEVICE_TYPE_MODEM
+        kGroupListArea = DEVICE_TYPE_GROUP_LIST
+        kModularGroupListArea = DEVICE_TYPE_SIP_GROUP_LIST
+        kCOIPArea = DEVICE_TYPE_EXT_LIST_AGENT_ID
+        kCO2WireArea = DEVICE_TYPE_EXT_LIST_KEYSET
+        kCO4WireArea = DEVICE_TYPE_EXT_LIST_SINGLE_LINE
+        kCODChassisArea = DEVICE_TYPE_EXT_LIST_STATION
+        kCOPRIArea = DEVICE_TYPE_EXT_LIST_CO_TRUNK_GROUP
+        kXNETArea = DEVICE_TYPE_EXT_LIST_HUNT_GROUP_MEMBER
+        kRouteGroupArea = DEVICE_TYPE_ROUTE_GROUP
+        kRerouteEntriesFromArea = DEVICE_TYPE_SIP_ROUTE_SET_TG
+        kRerouteEntriesToArea = DEVICE_TYPE_SIP_ROUTE_SET_VM
+        kPublicChargePlanArea = DEVICE_TYPE_FACILITY_GROUP
+        kPilotDirectoryArea = DEVICE_TYPE_OFF_NODE_APPLIC_AA
+        kCorIdDirectoryArea = DEVICE_TYPE_OFF_NODE_APPLIC_AAR
+        kFusionDirectoryArea = DEVICE_TYPE_OFF_NODE_APPLIC_CRA
+        kLDAPSyncDirectoryArea = DEVICE_TYPE_OFF_NODE_APPLIC_MNR
+        kADUserSyncDirectoryArea = DEVICE_TYPE_OFF_NODE_APPLIC_RAC
+        kProfileNo1Area = DEVICE_TYPE_OFF_NODE_APPLIC_STAR
+        kProfileNo2Area = DEVICE_TYPE_OFF_NODE_APPLIC_VM
+        kProfileNo3Area = DEVICE_TYPE_OFF_NODE_HUNT_GROUP
+        kProfileNo4Area = DEVICE_TYPE_OFF_NODE_PAGE_PORT
+        kProfileNo5Area = DEVICE_TYPE_OFF_NODE_PAGE_ZONE
+        kProfileNo6Area = DEVICE_TYPE_OFF_NODE_PHANTOM
+        kSpeedDirectoryArea = DEVICE_TYPE_OFF_NODE_KEYSET
+        kOffNodeDeviceArea = DEVICE_TYPE_OFF_NODE_SINGLE_LINE
+        kOffNodeBoardArea = DEVICE_TYPE_OFF_NODE_BCHANNEL_STATION
+        kNetworkVoiceMailArea = DEVICE_TYPE_OFF_NODE_UNASSOC_MB
+        kNetworkGroupDirectoryArea = DEVICE_TYPE_OFF_NODE_GROUP_LIST
+        kSystemSpeedDirectoryArea = DEVICE_TYPE_OFF_NODE_MODEM
+        kStationSpeedDirectoryArea = DEVICE_TYPE_NODE_IP_CONNECTION
+        kRiasArea = DEVICE_TYPE_REMOTE_NODE
+        kAgentIDSetDeviceArea = DEVICE_TYPE_AGENT_ID
+        kAXSGRoomsArea = DEVICE_TYPE_APPLICATION_AA
+        kAXSGBackupRoomsArea = DEVICE_TYPE_APPLICATION_AAR
+        kAXSGNonIRLPhonesArea = DEVICE_TYPE_APPLICATION_CRA
+        kAXSGPhonesArea = DEVICE_TYPE_APPLICATION_MNR
+        kAXSGMainStationsArea = DEVICE_TYPE_APPLICATION_RAC
+        kAXSGBackupStationsArea = DEVICE_TYPE_APPLICATION_STAR
+        kAXSGClustersArea = DEVICE_TYPE_APPLICATION_VM
+        kAXSGTrunksArea = DEVICE_TYPE_APPLICATION_VM
+        kFaxDocumentArea = DEVICE_TYPE_FAX_DOCUMENT
+        kInitialRoutesArea = DEVICE_TYPE_CO_TRUNK_GROUP
+        kAlternateRoutesArea = DEVICE_TYPE_NODE_TRUNK_GROUP
+        kBackupRoutesArea = DEVICE_TYPE_SIP_TRUNK_GROUP
+        kDigitTranslationArea = DEVICE_TYPE_DIGIT_TRANSLATION_NODE
+        kAVDAPNodeArea = DEVICE_TYPE_NODE_AVDAP
+        kFeatureCodeArea = DEVICE_TYPE_FEATURE_CODE
+        kDssDeviceArea = DEVICE_TYPE_DSS
+        kIPConnectionArea = DEVICE_TYPE_IP_CONNECTION
+        kIPConnectionGroupArea = DEVICE_TYPE_NODE_IP_CG
+        kNetworkGroupArea = DEVICE_TYPE_NETWORK_GROUP
+        kSIPPeerArea = DEVICE_TYPE_SIP_VM
+        kSIPTrunkArea = DEVICE_TYPE_SIP_PEER_TRUNK
+        kSIPPhoneArea = DEVICE_TYPE_SIP_PHONE
+        kSIPVMFeedArea = DEVICE_TYPE_SIP_ASSOCIATED_MAILBOX
+        kSIPVMIMAPArea = DEVICE_TYPE_SIP_UNASSOCIATED_MAILBOX
+        kSIPFaxArea = DEVICE_TYPE_SIP_STAR
+        kSIPFax2WayArea = DEVICE_TYPE_SIP_RECORD_A_CALL
+        kSIPeVMArea = DEVICE_TYPE_SIP_VOICE_MAIL
+        kSIPSpeechMiningArea = DEVICE_TYPE_SIP_MSG_NOTIFICATION_RETRIEVAL
+        kSIPPagingAdapterArea = DEVICE_TYPE_SIP_CALL_ROUTING_ANNOUNCEMENT
+        kSIPPagingGroupArea = DEVICE_TYPE_SIP_AUTO_ATTENDANT_RECALL
+        kSIPAutoAttendantArea = DEVICE_TYPE_SIP_AUTO_ATTENDANT
+        kMailboxNotificationArea = DEVICE_TYPE_REMOTE_CLICK_TO_CALL_DEV
+        kMailboxGreetingArea = DEVICE_TYPE_CNF_ASSISTANT_IVR
+        kVoicePortalArea = DEVICE_TYPE_VOICE_PORTAL
+        kSIPCOSArea = DEVICE_TYPE_SIP_PHONE_GROUP
+    End Enum
+
+    ' The handlers' own names for the same task and device numbers.
+    Public Enum AddDeleteTypes
+        DEVICE_LOOP_START = DEVICE_TYPE_LOOP_START
+        DEVICE_GROUND_START = DEVICE_TYPE_GROUND_START
+        DEVICE_DID = DEVICE_TYPE_DID
+        DEVICE_BCHANNEL = DEVICE_TYPE_BCHANNEL
+        DEVICE_E_AND_M = DEVICE_TYPE_EM
+        DEVICE_MFC = DEVICE_TYPE_MFC
+        DEVICE_MGCP_GATEWAY = DEVICE_TYPE_MGCP_GATEWAY_AND_ENDPOINT
+        DEVICE_MGCP_ENDPOINT = DEVICE_TYPE_MGCP_ENDPOINT
+        DEVICE_SIPTRUNK = DEVICE_TYPE_SIP_TRUNK
+    End Enum
+
+    Public Enum DBAccessTaskIDEnum
+        Add_QueryMailboxes = TASK_ADD_DEVICES
+        Change_QueryMailboxes = TASK_CHANGE_EXTENSION
+        Fields_QueryMailboxes = TASK_CHANGE_MAILBOX_FIELDS
+        Add_LocalMBCascadeLevels = TASK_ADD_CASCADE_LEVEL
+        Del_LocalMBCascadeLevels = TASK_REMOVE_CASCADE_LEVEL
+        Add_MusicOnHoldProfiles = TASK_ADD_MOH_PROFILES
+        Del_MusicOnHoldProfiles = TASK_DELETE_MOH_PROFILES
+    End Enum
+
+    Public Enum taskid
+        Add_QueryUserExtensionLists = TASK_ADD_DEVICES
+        Change_QueryUserExtensionLists = TASK_CHANGE_EXTENSION
+        Update_PERIPHERAL_HW_ADDRESS = TASK_UPDATE_DEVICE_HW_ADDRESS
+        Add_User_Step_Destinations = TASK_ADD_USER_STEP_DEST
+        Delete_User = TASK_DELETE_USERS
+        Delete_User_Step_Destinations = TASK_DELETE_USER_STEP_DESTS
+        Delete_User_Steps = TASK_DELETE_USER_STEPS
+        Delete_User_Destinations = TASK_DELETE_USER_DESTINATIONS
+    End Enum
+
+    Public Enum eDbTasks
+        eConst_QueryAdd = TASK_ADD_DEVICES
+        eConst_QueryChange = TASK_CHANGE_EXTENSION
+    End Enum
+
+    Public Enum eErrors
+        eErr_InvalidTaskID = 1
+    End Enum
+
+    Public Enum TaskIDs
+        nADD_GWVM = TASK_ADD_DEVICES
+        nADD_VMAIL_USER = TASK_ADD_DEVICES
+        nADD_GWVM_GRPWISE = TASK_ADD_DEVICES
+        nCHANGE_FEATURES = TASK_CHANGE_EXTENSION
+    End Enum
+
+    Public Enum eTask
+        lAdd_QueryBriPorts = TASK_ADD_BRI_PORT
+        lRemove_QueryBriPorts = TASK_REMOVE_BRI_PORT
+        lAdd_CallRoutingEntries = TASK_ADD_CALL_ROUTING_ENTRIES
+    End Enum
+
+    Public Enum DBIDs
+        lADD_VOICEPORTAL = TASK_ADD_DEVICES
+        lCHANGE_VOICEPORTAL = TASK_CHANGE_EXTENSION
+        lADD_DEFAULT_ENTRIES = TASK_ENABLE_DEFAULT_VOICE_PROCESSOR
+    End Enum
+
+    Public Enum DBAccess_DeviceTypeEnum
+        LocalMailbox = DEVICE_TYPE_LOCAL_MAILBOX
+        OffnodeMailbox = DEVICE_TYPE_OFF_NODE_MAILBOX
+    End Enum
+
+    Public Enum DefinesIpcc
+        DBIPCC_ADD_IPCC = TASK_ADD_IP_CALL_CONFIGURATIONS
+        DBIPCC_DEL_IPCC = TASK_DELETE_IP_CALL_CONFIGURATIONS
+    End Enum
+
+    Public Enum DefinesConn
+        ADD_CONN_IP_QUERY = TASK_ADD_DEVICES
+        CHANGE_CONN_IP_QUERY = TASK_CHANGE_EXTENSION
+    End Enum
+
+    ''' <summary>
+    ''' Raised for an unknown task id, as the other handlers raise vbObjectError + 1.
+    ''' </summary>
+    Public Const nDB_ERR_INVALID_TYPE As Integer = vbObjectError + 1
+    Public Const HR_INVALID_PARAM_TASK_CODE As Integer = vbObjectError + 1
+
+#End Region
+
 #Region "Common Functions"
 
     ''' <summary>

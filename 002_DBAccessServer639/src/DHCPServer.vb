@@ -13,7 +13,7 @@ Imports Microsoft.Office.Interop.Access.Dao
 
 		'Select task to be performed.
 		Select Case lTaskId
-		    Case 59
+		    Case 58
 	            Delete_IPAddressRanges(dbCurrent, lFolderType, arrTaskData)
             Case 60
 	            Delete_StaticIPAddress(dbCurrent, lFolderType, arrTaskData)

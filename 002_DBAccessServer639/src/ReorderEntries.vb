@@ -1,0 +1,77 @@
+Imports Microsoft.Office.Interop.Access.Dao
+
+''' <summary>
+''' Task 25 reorders the entries of the table that the folder type names, in the way DBServer
+''' reorders SIPRouteSets. Errors are shown and their number returned.
+''' </summary>
+Friend Class ReorderEntries
+    Public Function DoTask(ByRef dbCurrent As Database, ByRef lTaskId As Integer, _
+                           ByRef lFolderType As Integer, ByRef arrTaskData As Object) As Integer
+        On Error GoTo ErrorHandler
+
+        Select Case lTaskId
+            Case TASK_REORDER_EXT_ENTRIES
+                Reorder_Entries(dbCurrent, lFolderType, arrTaskData)
+
+            Case Else
+                Err.Raise(vbObjectError + 1, "DBAccessServer.ReorderEntries", "Invalid Task ID is specified!")
+        End Select
+
+        DoTask = 0
+
+ExitHere:
+        Exit Function
+
+ErrorHandler:
+        ErrorMessageBox()
+        DoTask = Err.Number
+        Resume ExitHere
+    End Function
+
+    Private Sub Reorder_Entries(ByRef dbDatabase As Database, ByRef lFolderType As Integer, _
+                                ByRef arrTaskData As Object)
+        Dim i, nPos, nOldOrder, nNewOrder As Short
+        Dim qdf As QueryDef
+        Dim rs As Recordset
+
+        qdf = dbDatabase.CreateQueryDef("", "PARAMETERS pDeviceID Long; SELECT * FROM [" & TableName(dbDatabase, lFolderType) & _
+                                        "] WHERE device_id = pDeviceID ORDER BY [order];")
+        ' Each row holds a device id, an old and a new position, counted from 0; a stored order is
+        ' its position + 1. The entry at the new position is parked at 0, the entries between
+        ' shift by one towards the new position, and the parked entry takes the old one.
+        For i = 0 To UBound(arrTaskData, 1)
+            qdf.Parameters("pDeviceID").Value = arrTaskData(i, 0)
+            nOldOrder = arrTaskData(i, 1)
+            nNewOrder = arrTaskData(i, 2)
+            rs = qdf.OpenRecordset(RecordsetTypeEnum.dbOpenDynaset)
+
+            SetOrder(rs, nNewOrder, 0)
+            If nOldOrder < nNewOrder Then
+                For nPos = nNewOrder - 1 To nOldOrder Step -1
+                    SetOrder(rs, nPos, nPos + 2)
+                Next nPos
+            Else
+                For nPos = nNewOrder + 1 To nOldOrder
+                    SetOrder(rs, nPos, nPos)
+                Next nPos
+            End If
+            SetOrder(rs, nNewOrder, nOldOrder + 1)
+            rs.Close()
+        Next i
+    End Sub
+
+    ''' <summary>
+    ''' Writes nOrder into the entry at position nPos; a position past the last entry raises.
+    ''' </summary>
+    Private Sub SetOrder(ByRef rs As Recordset, ByVal nPos As Short, ByVal nOrder As Short)
+        Dim n As Short
+
+        rs.MoveFirst()
+        For n = 1 To nPos
+            rs.MoveNext()
+        Next n
+        rs.Edit()
+        rs.Fields("order").Value = nOrder
+        rs.Update()
+    End Sub
+End Class
