@@ -9,6 +9,10 @@ Partial Friend Class frConfigure
 
 #Region "Constants"
 
+	Private Const WM_VSCROLL As Integer = &H115
+	Private Const SB_LINEUP As Integer = 0
+	Private Const SB_LINEDOWN As Integer = 1
+
 #End Region 'Constants
 
 #Region "Declarations"
@@ -416,7 +420,7 @@ ErrHandler:
         ' The first 8 characters of the text are the port key; both the new name and the new text
         ' reuse them.
         m_nodContext.Name = "CP" & VB.Left(m_nodContext.Text, 8)
-        m_nodContext.Text = VB.Left(m_nodContext.Text, 8) & g_strTwoSpaces & strModuleText
+        m_nodContext.Text = VB.Left(m_nodContext.Text, 8) & STR_SPACES & strModuleText
         m_nodContext.ImageIndex = 3
         m_nodContext.SelectedImageIndex = 3
 

@@ -119,6 +119,14 @@ Module modGlobal
     Public Const SPECIAL_TYPE_SINGLE_LINE_DID As Short = -95
     Public Const SPECIAL_TYPE_TRUNK_TRUNK As Short = -94
 
+    'IP device types that GetDeviceNodeTypeFromText returns.
+    Public Enum EnumDeviceNodeType
+        ntIPTelephone = 741
+        ntIPSingleLine = 742
+        ntIPSoftphone = 890
+        ntTelephoneElderix = 1058
+    End Enum
+
     'Report Type enumeration values
     Public Const REPORT_TYPE_NONE As Short = 559
     Public Const REPORT_TYPE_T1_REPORT As Short = 545
@@ -200,6 +208,23 @@ Module modGlobal
     Public Const IMAGE_CALL_ROUTING_ENTRY As Short = 26
     Public Const IMAGE_NPA_TABLE_ENTRY As Short = 27
     Public Const IMAGE_ELDERIX_IP_ENDPOINT As Short = 28
+
+    'Image list indexes of the port and device nodes in frConfigure.
+    Public Enum uElderixImages
+        UnequippedPort = IMAGE_NONE
+        IPEndpoint = IMAGE_IP_ENDPOINT
+        IPSoftphone = IMAGE_IP_SOFTPHONE
+        ElderixIPEndpoint = IMAGE_ELDERIX_IP_ENDPOINT
+    End Enum
+
+    Public Enum IconIndex
+        NODE = IMAGE_NONE
+    End Enum
+
+    'Result of ConvertDeviceToIP in frConfigure when nothing is converted.
+    Public Enum eATOIPDialogResults
+        NO_TRANSFER = 0
+    End Enum
 
     'Constants for Elderix Table checks.
     Public Const KEY_ELDERIX As String = "AAElderix"
