@@ -974,6 +974,7 @@ CREATE TABLE NodeTrunkGroups (
   trunk_group_device_id LONG DEFAULT 0
 );
 CREATE TABLE NumberingPlanTables (
+  method BYTE DEFAULT 0,
   numbering_plan_table_id LONG DEFAULT 0
 );
 CREATE TABLE OffNodeHuntGroups (
