@@ -533,7 +533,6 @@ ErrHndlr:
             Case Else
                 ' An unknown task id is rolled back and reported as vbObjectError + 1 through the
                 ' handler below.
-                DAODBEngine_definst.Workspaces(0).Rollback()
                 Err.Raise(vbObjectError + 1, "DBServer", "Invalid task id is specified")
         End Select
 
