@@ -27,3 +27,4 @@ build() {
 }
 
 build empty.accdb schema.sql rows.sql queries.sql
+build Default.accdb schema.sql rows.sql queries.sql defaults.sql

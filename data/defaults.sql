@@ -1,0 +1,3 @@
+-- Default.accdb: the rows a working 6.3.9 database holds beyond the static rows (the
+-- pseudo-devices, the local node, default settings). The library works on such a database, and the
+-- converter opens the country's copy as its default database.
