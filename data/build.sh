@@ -3,6 +3,8 @@
 # Usage: data/build.sh OUTDIR
 #   OUTDIR/empty.accdb  schema + static rows + saved queries (the converter's target template
 #                       and the database the library works on)
+#   OUTDIR/Default.accdb the same plus defaults.sql (a working database: the library's tests and
+#                       the converter's default database)
 # Each file is a plain SQLite database (the DAO stand-in's format), whatever its name.
 # Another file of the version folder is one more "build NAME sql-files..." line, e.g. a
 # Default.accdb as the same SQL plus a file of default rows.
