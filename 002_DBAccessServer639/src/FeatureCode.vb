@@ -38,8 +38,8 @@ Friend Class FeatureCode
 				Err.Raise(-2147221503, "DBAccessServer.Keyset", "Invalid task id is specified!")
 		End Select
 		
-CleanUp: 
 		DoTask = 0
+CleanUp: 
 		Exit Function
 		
 DO_HANDLER: 

@@ -102,7 +102,7 @@ DoTaskError:
 			'--- Add device to Devices table ---
 			lNewRecId = objAddDevices.Add(dbDatabase, lHostAccessDeviceId, nDeviceType, sName)
 			'--- Add device ID to Generic table ---
-			objAddTable.Add(dbDatabase, "NetworkGroups", lHostAccessDeviceId)
+			objAddTable.Add(dbDatabase, "NetworkGroups", lNewRecId)
 
 		Next nRowCtr
 
