@@ -485,6 +485,7 @@ CREATE TABLE DSSsACP (
   dss_key_map_id LONG DEFAULT 0
 );
 CREATE TABLE DTMFDetection (
+  dtmf_detection_id LONG DEFAULT 0,
   min_level_threshold SHORT DEFAULT 0
 );
 CREATE TABLE E1MfcR2 (
@@ -534,6 +535,7 @@ CREATE TABLE FaxDocuments (
   device_id LONG DEFAULT 0
 );
 CREATE TABLE FaxOnDemand (
+  fax_on_demand_id LONG DEFAULT 0,
   logo_document_id LONG DEFAULT 0
 );
 CREATE TABLE FeatureCodes (
@@ -818,7 +820,8 @@ CREATE TABLE MaintenanceAVDAP (
   auto_reboot_thursday YESNO DEFAULT 0,
   auto_reboot_time TEXT(8) COLLATE NOCASE,
   auto_reboot_tuesday YESNO DEFAULT 0,
-  auto_reboot_wednesday YESNO DEFAULT 0
+  auto_reboot_wednesday YESNO DEFAULT 0,
+  maintenance_avdap_id LONG DEFAULT 0
 );
 CREATE TABLE MetaDatabase (
   meta_database_id LONG PRIMARY KEY,
@@ -949,7 +952,8 @@ CREATE TABLE Networking (
   check_outgoing_access_for_offnode_devices YESNO DEFAULT 0
 );
 CREATE TABLE NetworkingAVDAP (
-  amis_outgoing_access TEXT(20) COLLATE NOCASE
+  amis_outgoing_access TEXT(20) COLLATE NOCASE,
+  networking_id LONG DEFAULT 0
 );
 CREATE TABLE NodeIPConnectionGroup (
   device_id LONG DEFAULT 0
@@ -1082,7 +1086,8 @@ CREATE TABLE Reports (
   report_type_id SHORT DEFAULT 0
 );
 CREATE TABLE ReportsAVDAP (
-  auto_print_day BYTE DEFAULT 0
+  auto_print_day BYTE DEFAULT 0,
+  reports_avdap_id LONG DEFAULT 0
 );
 CREATE TABLE ReportT1Cards (
   report_id LONG DEFAULT 0

@@ -2,13 +2,12 @@ Imports Microsoft.Office.Interop.Access.Dao
 
 ''' <summary>
 ''' Task 25 reorders the entries of the table that the folder type names, in the way DBServer
-''' reorders SIPRouteSets. Errors are shown and their number returned.
+''' reorders SIPRouteSets. Errors reach DBServer, which shows them, rolls the task back and returns
+''' their number.
 ''' </summary>
 Friend Class ReorderEntries
     Public Function DoTask(ByRef dbCurrent As Database, ByRef lTaskId As Integer, _
                            ByRef lFolderType As Integer, ByRef arrTaskData As Object) As Integer
-        On Error GoTo ErrorHandler
-
         Select Case lTaskId
             Case TASK_REORDER_EXT_ENTRIES
                 Reorder_Entries(dbCurrent, lFolderType, arrTaskData)
@@ -18,14 +17,6 @@ Friend Class ReorderEntries
         End Select
 
         DoTask = 0
-
-ExitHere:
-        Exit Function
-
-ErrorHandler:
-        ErrorMessageBox()
-        DoTask = Err.Number
-        Resume ExitHere
     End Function
 
     Private Sub Reorder_Entries(ByRef dbDatabase As Database, ByRef lFolderType As Integer, _
