@@ -24,3 +24,6 @@ INSERT INTO Stations (device_id, attendant_flag, attendant_device_id, outgoing_d
 INSERT INTO Keysets (device_id) VALUES (8);
 INSERT INTO UserExtensionListExtensions (user_extension_list_id, device_id) VALUES (3, 8), (4, 8);
 INSERT INTO FeatureCodes (device_id, logical_number_id) VALUES (9, 1);
+
+-- The DHCP server's default settings row, which DHCPServer task 65 copies back into a site database.
+INSERT INTO DHCPServerSettings (settings_id) VALUES (1);
