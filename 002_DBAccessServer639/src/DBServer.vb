@@ -59,11 +59,13 @@ ErrHndlr:
         ' Logoff touches no database, so it neither opens one nor begins a transaction. The
         ' matching check after the Select skips the commit.
         If lTaskId <> AcsTaskId.kTaskLogoff Then
-            ' InitializeDatabase must have run first, since it creates the engine used here.
-            m_dbDatabase = DAODBEngine_definst.OpenDatabase(m_DatabaseName)
+            ' InitializeDatabase must have run first, since it creates the engine used here. The
+            ' transaction begins first, so a database that cannot be opened is rolled back and its
+            ' error returned like any other.
+            DAODBEngine_definst.Workspaces(0).BeginTrans()
             ' The database is opened through the default workspace, so everything a handler writes
             ' in this call belongs to this transaction.
-            DAODBEngine_definst.Workspaces(0).BeginTrans()
+            m_dbDatabase = DAODBEngine_definst.OpenDatabase(m_DatabaseName)
         End If
 
         ' A folder type outside the Short range raises an overflow here. The transaction has

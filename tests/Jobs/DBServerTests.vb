@@ -22,15 +22,19 @@ Public Class DBServerTests
     End Sub
 
     <Fact>
-    Public Sub UnknownTaskRollsBackAndReturnsItsError()
+    Public Sub FailuresRollBackAndReturnTheirError()
         Dim strDb = NewDatabase()
         Dim srv = Server(strDb)
-        Dim nResult As Integer
+        Dim nResult, nMissing As Integer
 
-        Dim boxes = ClosingMessageBoxes(Sub() nResult = srv.DoTask(12, 0, New Object() {}))
+        Dim boxes = ClosingMessageBoxes(Sub()
+                                            nResult = srv.DoTask(12, 0, New Object() {})
+                                            nMissing = Server(strDb & ".missing").DoTask(AcsTaskId.kTaskGetHostOfficeTimeZoneOffset, 0, New Object() {0, New Object() {1}, 15, 1, 0})
+                                        End Sub)
 
         Assert.Equal(vbObjectError + 1, nResult)
-        Assert.Single(boxes)
+        Assert.NotEqual(0, nMissing)
+        Assert.Equal(2, boxes.Count)
         ' The transaction has ended: the next task runs and commits.
         Assert.Equal(0, srv.DoTask(AcsTaskId.kTaskGetHostOfficeTimeZoneOffset, 0, New Object() {0, New Object() {9}, 15, 1, 0}))
         Assert.Equal("9", Scalar(strDb, "SELECT option_definition_id FROM DHCPServerOptions"))
