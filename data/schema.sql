@@ -1379,7 +1379,8 @@ CREATE TABLE Trunks (
   dual_t1_config_id LONG DEFAULT 0,
   receive_gain SINGLE DEFAULT 0,
   system_echo_config_id LONG DEFAULT 0,
-  transmit_gain SINGLE DEFAULT 0
+  transmit_gain SINGLE DEFAULT 0,
+  trunk_group_device_id LONG DEFAULT 0
 );
 CREATE TABLE UserContacts (
   user_id LONG DEFAULT 0,

@@ -5,7 +5,7 @@ Imports System.Globalization
 ''' InitializeDatabase and runs one task with DoTask, then prints what DoTask returned.
 ''' Usage: DBServerExample database task folder [--rows] [item ...]
 ''' task and folder are AcsTaskId and FolderAreaCodes names or numbers. Each item is one element
-''' of the task data: a number, True/False, text, [a,b,c] (an array) or [a,b;c,d] (a 2-D array).
+''' of the task data: a number, True/False, Nothing, text, [a,b,c] (an array) or [a,b;c,d] (a 2-D array).
 ''' With --rows the task data is itself a 2-D array and each item is one row, a,b,c.
 ''' </summary>
 Module Program
@@ -68,6 +68,7 @@ Module Program
         If Integer.TryParse(s, n) Then Return n
         If Double.TryParse(s, NumberStyles.Float, CultureInfo.InvariantCulture, d) Then Return d
         If Boolean.TryParse(s, b) Then Return b
+        If s = "Nothing" Then Return Nothing
         Return s
     End Function
 
