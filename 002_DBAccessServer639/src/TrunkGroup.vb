@@ -105,6 +105,8 @@ PROC_ERR:
 			' *** Add Trunk Group Traces ***
 			'
 			dDevice = adTrunks.Add(dbDatabase, dDeviceId, nDeviceType, sTrunkGroupName)
+			' A device id of 0 lets Devices number the group, so every row below takes the id it got.
+			dDeviceId = dDevice
 
 			' *** Add Generic Table ***
 			adTrunkGroupGenTable.Add(dbDatabase, "TrunkGroups", dDeviceId)
