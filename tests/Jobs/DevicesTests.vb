@@ -84,7 +84,7 @@ Public Class DevicesTests
         Task(strDb, AcsTaskId.kTaskGetChassisBoard, FolderAreaCodes.kDigitalStationArea, Table({101, 119, "00:00:00:00:01:01"}, {102, 119, "00:00:00:00:01:02"}))
         Task(strDb, AcsTaskId.kTaskGetDeviceData, FolderAreaCodes.kDigitalStationArea, Table({101, 741, "00:00:00:00:02:01"}))
 
-        Assert.Equal({"101|1058|4|00:00:00:00:02:01|50100|1|2052", "102|741|4|00:00:00:00:01:02|0|0|0"}, Rows(strDb,
+        Assert.Equal({"101|1058|4|00:00:00:00:02:01|50100|1|2052", "102|741|4|00:00:00:00:01:02|0|1|0"}, Rows(strDb,
             "SELECT d.device_id, d.device_type, i.network_group_device_id, n.device_mac_address, n.audio_stream_receive_port, k.keyset_key_map_id, k.ic_volume " &
             "FROM Devices d JOIN IPDevices i USING (device_id) JOIN IPNetworkConfigurations n USING (device_id) JOIN Keysets k USING (device_id) WHERE d.device_id > 100"))
     End Sub
