@@ -5,6 +5,8 @@
 #                       and the database the library works on)
 #   OUTDIR/Default.accdb the same plus defaults.sql (a working database: the library's tests and
 #                       the converter's default database)
+#   OUTDIR/Languages.accdb, FlavorPackage.accdb, schema.dbs  the rest of the converter's version
+#                       folder: string tables, static tables by flavor, the schema file
 # Each file is a plain SQLite database (the DAO stand-in's format), whatever its name.
 # Another file of the version folder is one more "build NAME sql-files..." line, e.g. a
 # Default.accdb as the same SQL plus a file of default rows.
@@ -30,3 +32,6 @@ build() {
 
 build empty.accdb schema.sql rows.sql queries.sql
 build Default.accdb schema.sql rows.sql queries.sql defaults.sql
+build Languages.accdb languages.sql
+build FlavorPackage.accdb schema.sql rows.sql queries.sql flavor.sql
+build schema.dbs schema.sql

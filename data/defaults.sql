@@ -27,3 +27,8 @@ INSERT INTO FeatureCodes (device_id, logical_number_id) VALUES (9, 1);
 
 -- The DHCP server's default settings row, which DHCPServer task 65 copies back into a site database.
 INSERT INTO DHCPServerSettings (settings_id) VALUES (1);
+
+-- The converter's deltas read these: delta60948 the IP ports' DTMF payload, delta63516 adds the
+-- Cloudlink row to a converted database that lacks it.
+INSERT INTO CpcIPPorts (device_id, dtmf_decoding_payload) VALUES (0, 101);
+INSERT INTO CloudlinkConfigurations (cloudlink_configurations_id) VALUES (1);

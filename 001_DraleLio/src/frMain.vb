@@ -1242,6 +1242,9 @@ DBCopyRestore:
         'Flag this routine as done so that the timer will be stopped.
         m_bConvertDone = True
         Me.Close()
+        ' A Cancel closes the form inside IncrementProgress's DoEvents, which under Mono swallows the
+        ' quit message, so the message loop would wait forever; the program ends here instead.
+        End
 
         Exit Sub
 
