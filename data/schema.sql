@@ -726,7 +726,7 @@ CREATE TABLE Keysets (
   all_transient_displays_flag YESNO DEFAULT 0,
   allow_duplicate_call_data_entries YESNO DEFAULT 0,
   alternate_key_map_flag YESNO DEFAULT 0,
-  alternate_keyset_key_map_id LONG DEFAULT 0,
+  alternate_keyset_key_map_id LONG DEFAULT 1,
   alternate_transient_display_flag YESNO DEFAULT 0,
   application_profile_id LONG DEFAULT 0,
   attached_device_baud_rate_id LONG DEFAULT 0,
@@ -750,7 +750,7 @@ CREATE TABLE Keysets (
   elderix_screen_saver_timeout LONG DEFAULT 0,
   expanded_co_call_info_flag YESNO DEFAULT 0,
   handset_side_tone_gain SINGLE DEFAULT 0,
-  handsfree_flag YESNO DEFAULT 0,
+  handsfree_flag YESNO DEFAULT -1,
   headset_co_volume SHORT DEFAULT 0,
   headset_connect_flag YESNO DEFAULT 0,
   headset_flag YESNO DEFAULT 0,
@@ -759,7 +759,7 @@ CREATE TABLE Keysets (
   headset_tone_volume SHORT DEFAULT 0,
   ic_volume SHORT DEFAULT 0,
   information_display_flag YESNO DEFAULT 0,
-  keyset_key_map_id LONG DEFAULT 0,
+  keyset_key_map_id LONG DEFAULT 1,
   major_version BYTE DEFAULT 0,
   menu_display_flag YESNO DEFAULT 0,
   minor_version BYTE DEFAULT 0,
@@ -1384,7 +1384,8 @@ CREATE TABLE Trunks (
   dual_t1_config_id LONG DEFAULT 0,
   receive_gain SINGLE DEFAULT 0,
   system_echo_config_id LONG DEFAULT 0,
-  transmit_gain SINGLE DEFAULT 0
+  transmit_gain SINGLE DEFAULT 0,
+  trunk_group_device_id LONG DEFAULT 0
 );
 CREATE TABLE UserContacts (
   user_id LONG DEFAULT 0,
