@@ -217,6 +217,20 @@ Public Class ReferenceDataTests
     End Sub
 
     <Fact>
+    Public Sub DHCPServerConfigurationIsRefreshedFromTheRegisteredDefaultDatabase()
+        Dim strRegistry = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim strBin = AppDomain.CurrentDomain.BaseDirectory
+        Dim strDb = NewDatabase("Default.accdb", "DELETE FROM DHCPServerSettings; INSERT INTO DHCPServerOptions (option_definition_id, option_id) VALUES (5, 6);")
+        Run(IO.Path.Combine(strBin, "ProductStandIn.exe"), "register 6.3.9.0 " & IO.Path.Combine(strRegistry, "v639"), strRegistry)
+
+        ' The caller runs the task with the product's registry, where the library finds the folder.
+        Dim strOut = Run(IO.Path.Combine(strBin, "DBServerExample.exe"), strDb & " kTaskGetBoardRelatedIPConnectionSlots 0 x", strRegistry)
+
+        Assert.Equal("0", strOut.Trim())
+        Assert.Equal("1|0", Scalar(strDb, "SELECT (SELECT count(*) FROM DHCPServerSettings), (SELECT count(*) FROM DHCPServerOptions)"))
+    End Sub
+
+    <Fact>
     Public Sub VoiceProcessorDefaultsFillTheSingleRowTablesOnce()
         Dim strDb = NewDatabase(, "INSERT INTO AVDAP (voice_mail_type) VALUES (0);" &
             "INSERT INTO FeatureCodesStaticInformation VALUES (468, 40); INSERT INTO FeatureCodes (device_id, logical_number_id) VALUES (77, 40);")

@@ -22,13 +22,22 @@ Public Module TestDatabase
         Return dir.FullName
     End Function
 
-    ''' <summary>Runs a program to its end and returns its output; a failure fails the test.</summary>
-    Public Function Run(ByVal strFile As String, ByVal strArgs As String) As String
+    ''' <summary>
+    ''' Runs a program to its end (five minutes at most) and returns its output; a failure fails the
+    ''' test. A registry path gives the program that private Mono registry.
+    ''' </summary>
+    Public Function Run(ByVal strFile As String, ByVal strArgs As String, Optional ByVal strRegistry As String = Nothing) As String
         Dim info As New ProcessStartInfo(strFile, strArgs) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        If strRegistry IsNot Nothing Then info.EnvironmentVariables("MONO_REGISTRY_PATH") = strRegistry
         Using p As Process = Process.Start(info)
-            Dim strOut As String = p.StandardOutput.ReadToEnd() & p.StandardError.ReadToEnd()
-            p.WaitForExit()
+            Dim tOut = p.StandardOutput.ReadToEndAsync(), tErr = p.StandardError.ReadToEndAsync()
+            ' A message box left open would wait forever.
+            If Not p.WaitForExit(300000) Then
+                p.Kill()
+                Throw New TimeoutException(strFile & " " & strArgs & " did not end")
+            End If
+            Dim strOut As String = tOut.Result & tErr.Result
             If p.ExitCode <> 0 Then Throw New Exception(strFile & " " & strArgs & " failed: " & strOut)
             Return strOut
         End Using
