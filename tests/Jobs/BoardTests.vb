@@ -9,11 +9,7 @@ Public Class BoardTests
 
     ''' <summary>Runs one task as the caller does, closing (and keeping) any message box.</summary>
     Private Function Task(ByVal strDb As String, ByVal lTaskId As Integer, ByVal lFolderType As Integer, ByVal arrTaskData As Object) As Integer
-        Dim srv As New DBServer
-        Dim nResult As Integer
-        Assert.True(srv.InitializeDatabase(strDb, False))
-        m_lstBoxes = ClosingMessageBoxes(Sub() nResult = srv.DoTask(lTaskId, lFolderType, arrTaskData))
-        Return nResult
+        Return TaskResult(strDb, lTaskId, lFolderType, arrTaskData, m_lstBoxes)
     End Function
 
     Private Const ClockLists As String = "SELECT board_id, port, [order], reference_clock_list_type FROM PortsInfo ORDER BY 4, 3, 1, 2"

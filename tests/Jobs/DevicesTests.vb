@@ -9,15 +9,6 @@ Imports DBAccessServer_6_3_9.Common
 ''' </summary>
 Public Class DevicesTests
 
-    ''' <summary>Runs one task as the example program does; it must succeed and show no box.</summary>
-    Private Sub Task(ByVal strDb As String, ByVal taskId As AcsTaskId, ByVal folder As FolderAreaCodes, ByVal arrTaskData As Object)
-        Dim srv As New DBServer
-        Assert.True(srv.InitializeDatabase(strDb, False))
-        Dim nResult As Integer = -1
-        Assert.Empty(ClosingMessageBoxes(Sub() nResult = srv.DoTask(taskId, folder, arrTaskData)))
-        Assert.Equal(0, nResult)
-    End Sub
-
     ''' <summary>Task data of the add tasks: one row per device.</summary>
     Private Function Table(ByVal ParamArray rows()() As Object) As Object(,)
         Dim arr(rows.Length - 1, rows(0).Length - 1) As Object
@@ -27,11 +18,6 @@ Public Class DevicesTests
             Next
         Next
         Return arr
-    End Function
-
-    ''' <summary>Task data of the change tasks: ids, old extensions, new extensions (Nothing deletes).</summary>
-    Private Function Change(ByVal ids() As Object, ByVal olds() As Object, ByVal news() As Object) As Object()
-        Return New Object() {ids, olds, news}
     End Function
 
     Private Sub Add(ByVal strDb As String, ByVal folder As FolderAreaCodes, ByVal ParamArray rows()() As Object)
@@ -400,11 +386,9 @@ Public Class DevicesTests
     Public Sub AFailedAddShowsAndReturnsItsError()
         ' A single line needs its board's type, and board 9 does not exist.
         Dim strDb = NewDatabase("Default.accdb")
-        Dim srv As New DBServer
-        Assert.True(srv.InitializeDatabase(strDb, False))
-        Dim nResult As Integer
+        Dim boxes As List(Of String) = Nothing
 
-        Dim boxes = ClosingMessageBoxes(Sub() nResult = srv.DoTask(AcsTaskId.kTaskInsertDevice, FolderAreaCodes.kDigitalStationCardArea, Table({101, "1001", 9, 1, 1})))
+        Dim nResult = TaskResult(strDb, AcsTaskId.kTaskInsertDevice, FolderAreaCodes.kDigitalStationCardArea, Table({101, "1001", 9, 1, 1}), boxes)
 
         Assert.Single(boxes)
         Assert.NotEqual(0, nResult)

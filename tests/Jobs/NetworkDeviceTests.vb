@@ -13,24 +13,6 @@ Public Class NetworkDeviceTests
     Private Const NewDevices As String = "SELECT device_id, extension, device_type FROM Devices WHERE device_id > 8 ORDER BY 1"
 
     ''' <summary>Runs one task as the caller does; a task that fails shows one message box.</summary>
-    Private Function TaskResult(ByVal strDb As String, ByVal lTaskId As Integer, ByVal lFolder As Integer, ByVal arrTaskData As Object) As Integer
-        Dim srv As New DBServer
-        srv.InitializeDatabase(strDb, False)
-        Dim nResult As Integer
-        Dim boxes = ClosingMessageBoxes(Sub() nResult = srv.DoTask(lTaskId, lFolder, arrTaskData))
-        Assert.Equal(If(nResult = 0, 0, 1), boxes.Count)
-        Return nResult
-    End Function
-
-    Private Sub Task(ByVal strDb As String, ByVal lTaskId As Integer, ByVal lFolder As Integer, ByVal arrTaskData As Object)
-        Assert.Equal(0, TaskResult(strDb, lTaskId, lFolder, arrTaskData))
-    End Sub
-
-    ''' <summary>A change-extension task: device ids, their old extensions, new ones (Nothing deletes).</summary>
-    Private Function Change(ByVal ids() As Object, ByVal oldExtensions() As Object, ByVal newExtensions() As Object) As Object
-        Return New Object() {ids, oldExtensions, newExtensions}
-    End Function
-
     ''' <summary>
     ''' Adds the rows, renames every new device to the given extensions, then deletes one device
     ''' (the first new one unless lDeleteId is given).
@@ -94,7 +76,9 @@ Public Class NetworkDeviceTests
         Assert.Equal({"10|Rates|216"}, Rows(strDb, NewDevices))
         Assert.Equal({"10"}, Rows(strDb, "SELECT device_id FROM FaxDocuments"))
         ' A task the handler does not know returns the error it shows.
-        Assert.Equal(vbObjectError + 1, TaskResult(strDb, AcsTaskId.kTaskSaveDeviceData, FolderAreaCodes.kFaxDocumentArea, New Object(,) {{0, "Menu"}}))
+        Dim boxes As List(Of String) = Nothing
+        Assert.Equal(vbObjectError + 1, TaskResult(strDb, AcsTaskId.kTaskSaveDeviceData, FolderAreaCodes.kFaxDocumentArea, New Object(,) {{0, "Menu"}}, boxes))
+        Assert.Single(boxes)
     End Sub
 
     <Fact>
@@ -111,7 +95,9 @@ Public Class NetworkDeviceTests
         Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kFeatureCodeArea, Change({7}, {"355"}, {"356"}))
 
         ' The refusal is shown and its error returned.
-        Assert.Equal(vbObjectError + 1, TaskResult(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kFeatureCodeArea, Change({7}, {"356"}, Nothing)))
+        Dim boxes As List(Of String) = Nothing
+        Assert.Equal(vbObjectError + 1, TaskResult(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kFeatureCodeArea, Change({7}, {"356"}, Nothing), boxes))
+        Assert.Single(boxes)
         Assert.Equal("7|356|1", Scalar(strDb, "SELECT Devices.device_id, extension, logical_number_id FROM Devices JOIN FeatureCodes ON Devices.device_id = FeatureCodes.device_id"))
     End Sub
 

@@ -8,15 +8,6 @@ Imports DBAccessServer_6_3_9.Common
 ''' </summary>
 Public Class ReferenceDataTests
 
-    ''' <summary>Runs one task on a new DBServer and asserts that it succeeded without a message box.</summary>
-    Private Sub Task(ByVal strDb As String, ByVal lTaskId As Integer, ByVal lFolderType As Integer, ByVal arrTaskData As Object)
-        Dim srv As New DBServer
-        Dim nResult As Integer = -1
-        Assert.True(srv.InitializeDatabase(strDb, False))
-        Assert.Empty(ClosingMessageBoxes(Sub() nResult = srv.DoTask(lTaskId, lFolderType, arrTaskData)))
-        Assert.Equal(0, nResult)
-    End Sub
-
     ''' <summary>The rows of a query joined by spaces.</summary>
     Private Function Text(ByVal strDb As String, ByVal strSql As String) As String
         Return String.Join(" ", Rows(strDb, strSql))
@@ -282,11 +273,9 @@ Public Class ReferenceDataTests
     <Fact>
     Public Sub TrunkDescriptionReorderPastTheLastEntryRollsBackEveryRow()
         Dim strDb = NewDatabase(, ROUTE_SETS)
-        Dim srv As New DBServer
-        Dim nResult As Integer
-        Assert.True(srv.InitializeDatabase(strDb, False))
+        Dim boxes As List(Of String) = Nothing
 
-        Dim boxes = ClosingMessageBoxes(Sub() nResult = srv.DoTask(AcsTaskId.kTaskGetTrunkDescription, 1022, New Object(,) {{7, 0, 2}, {7, 5, 1}}))
+        Dim nResult = TaskResult(strDb, AcsTaskId.kTaskGetTrunkDescription, 1022, New Object(,) {{7, 0, 2}, {7, 5, 1}}, boxes)
 
         Assert.Single(boxes)
         Assert.NotEqual(0, nResult)

@@ -94,6 +94,30 @@ Public Module TestDatabase
     End Function
 
     ''' <summary>
+    ''' Runs one task on a new DBServer, as its caller does, and returns what DoTask returned; the
+    ''' message boxes it showed go to boxes.
+    ''' </summary>
+    Public Function TaskResult(ByVal strDb As String, ByVal lTaskId As Integer, ByVal lFolderType As Integer, ByVal arrTaskData As Object, Optional ByRef boxes As List(Of String) = Nothing) As Integer
+        Dim srv As New DBAccessServer_6_3_9.DBServer
+        Dim nResult As Integer = -1
+        Xunit.Assert.True(srv.InitializeDatabase(strDb, False))
+        boxes = ClosingMessageBoxes(Sub() nResult = srv.DoTask(lTaskId, lFolderType, arrTaskData))
+        Return nResult
+    End Function
+
+    ''' <summary>Runs one task and asserts that it succeeded without a message box.</summary>
+    Public Sub Task(ByVal strDb As String, ByVal lTaskId As Integer, ByVal lFolderType As Integer, ByVal arrTaskData As Object)
+        Dim boxes As List(Of String) = Nothing
+        Xunit.Assert.Equal(0, TaskResult(strDb, lTaskId, lFolderType, arrTaskData, boxes))
+        Xunit.Assert.Empty(boxes)
+    End Sub
+
+    ''' <summary>A change-extension task: device ids, their old extensions, new ones (Nothing deletes).</summary>
+    Public Function Change(ByVal ids() As Object, ByVal oldExtensions() As Object, ByVal newExtensions() As Object) As Object()
+        Return New Object() {ids, oldExtensions, newExtensions}
+    End Function
+
+    ''' <summary>
     ''' Runs the action on this thread while a timer closes every message box it shows, and
     ''' returns the boxes' texts.
     ''' </summary>
