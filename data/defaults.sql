@@ -45,3 +45,9 @@ INSERT INTO DHCPServerSettings (settings_id) VALUES (1);
 -- Cloudlink row to a converted database that lacks it.
 INSERT INTO CpcIPPorts (device_id, dtmf_decoding_payload) VALUES (0, 101);
 INSERT INTO CloudlinkConfigurations (cloudlink_configurations_id) VALUES (1);
+
+-- The other platform's conversion runs the deltas from 2.1.0.7 on: delta2400 copies the default key
+-- map's keys, each of which holds a value; delta3000 the echo canceller and e-mail gateway settings.
+UPDATE KeysetDefaultProgrammableKeys SET field_value = '0';
+INSERT INTO EchoCancellerSettings (echo_canceller_settings_id, voip_echo_canceller_setting) VALUES (1, 1);
+INSERT INTO EmailGatewaySettings (email_gw_id, administrator_email_address, email_address, email_password, email_pop_server, email_real_name, email_smtp_server, email_username) VALUES (1, '', '', '', '', '', '', '');

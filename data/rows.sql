@@ -222,7 +222,6 @@ INSERT INTO "CleanUpBoards" ("table_name", "field_name", "Action", "Default", "d
 ('Nodes', 'afc_camped_on_to_this_dev_board_id', 'Default', 0, NULL, NULL, NULL),
 ('NodeTrunkGroups', 'board_id', 'Delete', NULL, NULL, NULL, NULL),
 ('OptionsBoards', 'board_id', 'Delete', NULL, NULL, NULL, NULL),
-('PhysicalDevices', 'board_id', 'Delete', NULL, NULL, NULL, NULL),
 ('PortFolders', 'board_id', 'Delete', NULL, NULL, NULL, NULL),
 ('PortsErrorUpdate', 'board_id', 'Delete', NULL, NULL, NULL, NULL),
 ('PortsInfo', 'board_id', 'Delete', NULL, NULL, NULL, NULL),
@@ -294,3 +293,8 @@ INSERT INTO "CleanUpDHCPServerStaticIPAddresses" ("table_name", "field_name", "A
 INSERT INTO "CleanUpDHCPServerElderixTags" ("table_name", "field_name", "Action", "Default", "dependant_field_name", "dependant_field_default", "LookUp") VALUES
 ('DHCPServerStaticIPAddresses', 'elderix_tag_id', 'Default', 0, NULL, NULL, NULL);
 
+
+-- The extension space of the device types dialed like a station: a new device's extension must not
+-- clash with theirs (GetFirstValidExtension, for the modem that the other platform's conversion adds).
+INSERT INTO "DeviceTypeInformation" ("device_type", "Espace") VALUES
+(119, 1), (120, 1), (129, 1), (131, 1), (133, 1), (138, 1), (578, 1), (721, 1), (741, 1), (742, 1), (890, 1), (1058, 1), (1107, 1);

@@ -331,13 +331,13 @@ CREATE TABLE COTrunkGroups (
   do_not_propagate_orig_cid_to_pa_identity YESNO DEFAULT 0
 );
 CREATE TABLE CpcIPPorts (
-  current_hostname TEXT(64) COLLATE NOCASE,
+  current_hostname TEXT(64) COLLATE NOCASE DEFAULT '',
   default_ip_gateway_address TEXT(64) COLLATE NOCASE,
   device_id LONG DEFAULT 0,
   dns_search_list TEXT(255) COLLATE NOCASE,
   dtmf_decoding_payload BYTE DEFAULT 0,
   enable_ssh_server YESNO DEFAULT 0,
-  hostname TEXT(64) COLLATE NOCASE,
+  hostname TEXT(64) COLLATE NOCASE DEFAULT '',
   ip_address_assignment_dhcp YESNO DEFAULT 0,
   listening_port LONG DEFAULT 0,
   primary_dns_ip_address TEXT(64) COLLATE NOCASE,
@@ -345,7 +345,7 @@ CREATE TABLE CpcIPPorts (
   ssh_server_port LONG DEFAULT 0,
   web_listening_port LONG DEFAULT 0,
   web_server YESNO DEFAULT 0,
-  web_theme TEXT(100) COLLATE NOCASE
+  web_theme SHORT DEFAULT 0
 );
 CREATE TABLE CPInformation (
   chassis_type SHORT DEFAULT 0,
@@ -639,7 +639,7 @@ CREATE TABLE IPNetworkConfigurations (
 );
 CREATE TABLE IPSSettings (
   current_ip_address TEXT(64) COLLATE NOCASE,
-  current_ips_hostname TEXT(64) COLLATE NOCASE,
+  current_ips_hostname TEXT(64) COLLATE NOCASE DEFAULT '',
   current_network_subnet_mask TEXT(64) COLLATE NOCASE,
   current_wins_dns_ip_address TEXT(64) COLLATE NOCASE,
   default_ip_gateway_address TEXT(64) COLLATE NOCASE,
@@ -653,7 +653,7 @@ CREATE TABLE IPSSettings (
   ips_default_ip_gateway_address TEXT(64) COLLATE NOCASE,
   ips_default_network_subnet_mask TEXT(64) COLLATE NOCASE,
   ips_enable_ssh_server YESNO DEFAULT 0,
-  ips_hostname TEXT(64) COLLATE NOCASE,
+  ips_hostname TEXT(64) COLLATE NOCASE DEFAULT '',
   ips_ip_address_assignment_dhcp YESNO DEFAULT 0,
   ips_listening_port LONG DEFAULT 0,
   ips_setting_id LONG DEFAULT 0,
@@ -665,7 +665,7 @@ CREATE TABLE IPSSettings (
   ips_web_listening_port LONG DEFAULT 0,
   ips_web_server YESNO DEFAULT 0,
   ips_web_ssh_password TEXT(20) COLLATE NOCASE,
-  ips_web_theme TEXT(100) COLLATE NOCASE,
+  ips_web_theme SHORT DEFAULT 0,
   ips_wins_dns_ip_address TEXT(64) COLLATE NOCASE,
   listening_port LONG DEFAULT 0,
   ssh_server_port LONG DEFAULT 0,
@@ -676,7 +676,7 @@ CREATE TABLE IPSSettings (
   web_listening_port LONG DEFAULT 0,
   web_server YESNO DEFAULT 0,
   web_ssh_password TEXT(20) COLLATE NOCASE,
-  web_theme TEXT(100) COLLATE NOCASE,
+  web_theme SHORT DEFAULT 0,
   wins_dns_ip_address TEXT(64) COLLATE NOCASE
 );
 CREATE TABLE IPVoiceChannels (

@@ -49,9 +49,10 @@ Friend Class ConvertElderixToIT5KClass
 		m_frConfigure.Show()
 		frMain.Hide()
 
-		' Keeps the message loop running so the configuration form stays responsive. Returns only
-		' once m_bConfigurationDone becomes True, which nothing in this method sets.
-		While m_bConfigurationDone = False
+		' Keeps the message loop running so the configuration form stays responsive. Returns once
+		' m_bConfigurationDone becomes True, which nothing in this method sets, or once the form is
+		' disposed without closing events (Application.Exit after an unhandled error under Mono).
+		While m_bConfigurationDone = False And Not m_frConfigure.IsDisposed
 			System.Windows.Forms.Application.DoEvents()
 		End While
 

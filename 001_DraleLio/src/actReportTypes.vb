@@ -20,7 +20,7 @@ Friend Class actReportTypes
             ' The warning and the cleanup run only when at least one matching report exists.
             ' Otherwise all four tables are left as they are.
             If rsRecordset.EOF = False Then
-                WriteWarningToPipeAndLog("E1/T1 Report Programming has been detected and removed." & vbLf & _
+                WriteWarningToPipeAndLog("E1/T1 Report Programming has been detected and removed." & WPF_NEWLINE & _
                                          "Please program new E1/T1/PRI Reports as needed.")
 
                 ' Matching reports are given type 559 instead of being deleted.

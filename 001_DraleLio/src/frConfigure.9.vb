@@ -292,7 +292,7 @@ ErrorHandler:
         ElseIf m_nodDestinationElderix IsNot Nothing Then
             ClearSelectedNodes()
 
-            CanIT5KNodeBeDragged(m_nodDestinationIT5K)
+            CanElderixNodeBeDragged(m_nodDestinationElderix)
 
             m_nodDestinationElderix = Nothing
         ElseIf m_oClickedSelectedNode IsNot Nothing Then

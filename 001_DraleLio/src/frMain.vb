@@ -1236,8 +1236,9 @@ DBCopyRestore:
         'Close the log file
         m_ioLogFile.Close()
 
-        'Finally, close this form
-        frConfigure.Close()
+        ' Finally, close the configuration form. Its default instance exists only if something
+        ' created it, and testing it against Nothing creates none (frMain may be disposed by now).
+        If frConfigure IsNot Nothing Then frConfigure.Close()
 
         'Flag this routine as done so that the timer will be stopped.
         m_bConvertDone = True

@@ -120,14 +120,14 @@ Done:
 
         strSQL = "SELECT DeviceTypeInformation.device_type FROM [DeviceTypeInformation] WHERE [espace] = " & eSpaceNum & " ORDER BY [device_type] ASC"
         rs = m_dbTarget.OpenRecordset(strSQL, RecordsetTypeEnum.dbOpenSnapshot, RecordsetOptionEnum.dbReadOnly)
-        ' Builds a parenthesised list such as "(3, 7, )" for the In clause used by
+        ' Builds a parenthesised list such as "(3, 7)" for the In clause used by
         ' GetFirstValidExtension.
         strResult = "("
         While Not rs.EOF()
             strResult = strResult & rs.Fields("device_type").Value & ", "
             rs.MoveNext()
         End While
-        strResult = strResult & ")"
+        strResult = Replace(strResult & ")", ", )", ")")
 
         Return strResult
 
