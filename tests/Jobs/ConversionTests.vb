@@ -38,7 +38,7 @@ Public Class ConversionTests
     End Function
 
     ''' <summary>A new folder holding the test source (plus the tests/data SQL files named) and its .dbs.</summary>
-    Private Shared Function NewSource(Optional ByVal strMore As String = "", Optional ByVal strSql As String = "") As String
+    Friend Shared Function NewSource(Optional ByVal strMore As String = "", Optional ByVal strSql As String = "") As String
         If Not s_bRegistered Then
             StandIn("register " & Target & " " & Path.Combine(s_strRegistry, "v639"))
             s_bRegistered = True
@@ -50,7 +50,7 @@ Public Class ConversionTests
         Return strSite
     End Function
 
-    Private Shared Function Convert(ByVal strSite As String, Optional ByVal strHardware As String = "0", Optional ByVal onLine As Action(Of String) = Nothing) As List(Of String)
+    Friend Shared Function Convert(ByVal strSite As String, Optional ByVal strHardware As String = "0", Optional ByVal onLine As Action(Of String) = Nothing) As List(Of String)
         Dim strLog As String = Path.Combine(Path.GetDirectoryName(strSite), "convert.log")
         Return StandIn("convert t" & Process.GetCurrentProcess().Id & " " & strSite & " " & Target & " " & strHardware & " " & strLog & " Verbose", onLine)
     End Function
@@ -156,9 +156,10 @@ Public Class ConversionTests
                 Dim strBox As String = Run("timeout", "30 xdotool search --sync --onlyvisible --name ""Cancel 5000 CP Database Conversion""").Split(ControlChars.Lf)(0)
                 Run("xdotool", "key --window " & strBox & " Return")
             End Sub)
-        ' Mono prints the errors of the form that Cleanup creates after the close among the frames.
         Assert.True(bCancelled)
         Assert.Contains("EXIT ", frames)
+        ' Cleanup creates no configuration form (frMain is disposed by then) only to close it.
+        Assert.DoesNotContain(frames, Function(s) s.Contains("ObjectDisposedException"))
         Assert.DoesNotContain("STATUS Applying deltas...", frames)
     End Sub
 
