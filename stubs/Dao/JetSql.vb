@@ -241,10 +241,10 @@ Namespace Microsoft.Office.Interop.Access.Dao
                     While j < n AndAlso (Char.IsDigit(strSql(j)) OrElse (strSql(j) = "."c AndAlso j + 1 < n AndAlso Char.IsDigit(strSql(j + 1))))
                         j += 1
                     End While
-                    ' A name may begin with digits (85X8FarEndDecouplingValues); a number glued to a
-                    ' keyword (5AND) stays a number.
+                    ' A name may begin with digits (85X8FarEndDecouplingValues, digits again after its
+                    ' first letters); a number glued to a keyword (5AND) stays a number.
                     Dim word = Regex.Match(strSql.Substring(j), "^[A-Za-z_]\w*").Value
-                    If word <> "" AndAlso Array.IndexOf({"AND", "OR", "NOT", "IN", "IS", "LIKE", "BETWEEN", "FROM", "WHERE", "ORDER", "GROUP", "AS"}, word.ToUpperInvariant()) < 0 Then
+                    If Regex.IsMatch(word, "\d") Then
                         toks.Add(Q(strSql.Substring(i, j - i) & word))
                         i = j + word.Length
                         Continue While
