@@ -21,15 +21,15 @@ Public Class DevicesTests
     End Function
 
     Private Sub Add(ByVal strDb As String, ByVal folder As FolderAreaCodes, ByVal ParamArray rows()() As Object)
-        Task(strDb, AcsTaskId.kTaskInsertDevice, folder, Table(rows))
+        TaskSucceeds(strDb, AcsTaskId.kTaskInsertDevice, folder, Table(rows))
     End Sub
 
     Private Sub Rename(ByVal strDb As String, ByVal folder As FolderAreaCodes, ByVal id As Integer, ByVal strOld As String, ByVal strNew As String)
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, folder, Change({id}, {strOld}, {strNew}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, folder, Change({id}, {strOld}, {strNew}))
     End Sub
 
     Private Sub Delete(ByVal strDb As String, ByVal folder As FolderAreaCodes, ByVal id As Integer, ByVal strExtension As String)
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, folder, Change({id}, {strExtension}, Nothing))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, folder, Change({id}, {strExtension}, Nothing))
     End Sub
 
     ''' <summary>The ids holding rows in each table, "table:ids" joined by spaces.</summary>
@@ -67,8 +67,8 @@ Public Class DevicesTests
         Dim strDb = NewDatabase("Default.accdb", StationBoards)
         Add(strDb, FolderAreaCodes.kDigitalStationArea, {101, "1001", 1, 1, 1}, {102, "1002", 1, 2, 1})
 
-        Task(strDb, AcsTaskId.kTaskGetChassisBoard, FolderAreaCodes.kDigitalStationArea, Table({101, 119, "00:00:00:00:01:01"}, {102, 119, "00:00:00:00:01:02"}))
-        Task(strDb, AcsTaskId.kTaskGetDeviceData, FolderAreaCodes.kDigitalStationArea, Table({101, 741, "00:00:00:00:02:01"}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetChassisBoard, FolderAreaCodes.kDigitalStationArea, Table({101, 119, "00:00:00:00:01:01"}, {102, 119, "00:00:00:00:01:02"}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetDeviceData, FolderAreaCodes.kDigitalStationArea, Table({101, 741, "00:00:00:00:02:01"}))
 
         Assert.Equal({"101|1058|4|00:00:00:00:02:01|50100|1|2052", "102|741|4|00:00:00:00:01:02|0|1|0"}, Rows(strDb,
             "SELECT d.device_id, d.device_type, i.network_group_device_id, n.device_mac_address, n.audio_stream_receive_port, k.keyset_key_map_id, k.ic_volume " &
@@ -80,7 +80,7 @@ Public Class DevicesTests
         Dim strDb = NewDatabase("Default.accdb", StationBoards)
         Add(strDb, FolderAreaCodes.kDigitalStationArea, {101, "1001", 1, 1, 1}, {102, "1002", 1, 2, 1})
 
-        Task(strDb, AcsTaskId.kTaskGetAllPilotNos, FolderAreaCodes.kDigitalStationArea, Table({101, 119, "00:00:00:00:03:01"}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetAllPilotNos, FolderAreaCodes.kDigitalStationArea, Table({101, 119, "00:00:00:00:03:01"}))
 
         ' The converted station leaves its port and the keyset auto list (PP052, device 6).
         Assert.Equal({"101|1058|00:00:00:00:03:01|4|2052", "102|119|||0"}, Rows(strDb,
@@ -100,13 +100,13 @@ Public Class DevicesTests
 
         ' A new phantom: 101 becomes type 850 and gives up its port, taking the single line on
         ' circuit 2 of that port with it.
-        Task(strDb, AcsTaskId.kTaskGetAllCorIDs, FolderAreaCodes.kDigitalStationArea, Table({101, 119, 0}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetAllCorIDs, FolderAreaCodes.kDigitalStationArea, Table({101, 119, 0}))
         Assert.Equal({"101|1001|850", "102|1002|119"}, Rows(strDb, "SELECT device_id, extension, device_type FROM Devices WHERE device_id > 100"))
         Assert.Equal("PhysicalDevices:102", Holders(strDb, "device_id", "PhysicalDevices"))
 
         ' Switching: station 102 keeps its port and takes the phantom's extension and settings;
         ' the phantom takes the station's, with its keys, and references to 102 follow to 101.
-        Task(strDb, AcsTaskId.kTaskGetAllCorIDs, FolderAreaCodes.kDigitalStationArea, Table({102, 119, 101}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetAllCorIDs, FolderAreaCodes.kDigitalStationArea, Table({102, 119, 101}))
         Assert.Equal({"101|1002|850|p102|True|False|k102", "102|1001|119|p101|False|True|k101"}, Rows(strDb,
             "SELECT d.device_id, d.extension, d.device_type, s.password, s.hot_desk_user_enable_flag, s.hot_desk_destination_enable_flag, k.field_value " &
             "FROM Devices d JOIN Stations s USING (device_id) JOIN StationProgrammableKeys k USING (device_id) WHERE d.device_id > 100 AND k.station_programmable_key_id = 1 ORDER BY 1"))
@@ -201,9 +201,9 @@ Public Class DevicesTests
         Add(strDb, FolderAreaCodes.kVoiceMailPortArea, {501, "2001", True}, {502, "2002", True})
         Add(strDb, FolderAreaCodes.kAutoAttendantPortArea, {511, "3001", False, 600})
         ' Device, mailbox number, cascade levels, primary, AMIS, outgoing access.
-        Task(strDb, AcsTaskId.kTaskGetMailboxIndex, FolderAreaCodes.kVoiceMailPortArea, New Object() {501, "2001", New Object() {1, 2, 3}, True, False, "9"})
-        Task(strDb, AcsTaskId.kTaskGetMailboxIndex, FolderAreaCodes.kVoiceMailPortArea, New Object() {502, "2002", New Object() {1}, False, False, "8"})
-        Task(strDb, AcsTaskId.kTaskGetMailboxIndexByDescription, FolderAreaCodes.kVoiceMailPortArea, New Object() {501, "2001", New Object() {2}, True})
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetMailboxIndex, FolderAreaCodes.kVoiceMailPortArea, New Object() {501, "2001", New Object() {1, 2, 3}, True, False, "9"})
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetMailboxIndex, FolderAreaCodes.kVoiceMailPortArea, New Object() {502, "2002", New Object() {1}, False, False, "8"})
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetMailboxIndexByDescription, FolderAreaCodes.kVoiceMailPortArea, New Object() {501, "2001", New Object() {2}, True})
         Rename(strDb, FolderAreaCodes.kAutoAttendantPortArea, 511, "3001", "3101")
 
         Assert.Equal({"501|2001|201", "502|2002|201", "511|3101|202"}, Rows(strDb, "SELECT d.device_id, extension, device_type FROM Devices d JOIN Mailboxes USING (device_id)"))
@@ -317,7 +317,7 @@ Public Class DevicesTests
                                                   "INSERT INTO DeviceOrdering VALUES (731, 1), (732, 2), (733, 3), (734, 4)")
 
         ' Each row: a device of the type, then the position that the device at the second one moves to.
-        Task(strDb, AcsTaskId.kTaskGetFirstDeviceOfClass, FolderAreaCodes.kRouteGroupArea, Table({731, 0, 2}, {734, 3, 1}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskGetFirstDeviceOfClass, FolderAreaCodes.kRouteGroupArea, Table({731, 0, 2}, {734, 3, 1}))
 
         Assert.Equal({"R3", "R2", "R4", "R1"}, Rows(strDb, "SELECT extension FROM Devices JOIN DeviceOrdering USING (device_id) ORDER BY [order]"))
     End Sub
@@ -326,8 +326,8 @@ Public Class DevicesTests
     Public Sub RerouteEntriesMoveWithinTheirDevice()
         Dim strDb = NewDatabase("Default.accdb", "INSERT INTO SIPRouteSets VALUES (800, 1), (800, 2), (800, 3), (800, 4), (801, 1)")
 
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kRerouteEntriesFromArea, Table({800, 0, 2}))
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kRerouteEntriesToArea, Table({800, 3, 1}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kRerouteEntriesFromArea, Table({800, 0, 2}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kRerouteEntriesToArea, Table({800, 3, 1}))
 
         ' Rows are told apart by the rowid they were inserted with.
         Assert.Equal({"3", "2", "4", "1", "5"}, Rows(strDb, "SELECT rowid FROM SIPRouteSets ORDER BY device_id, [order]"))
@@ -358,7 +358,7 @@ Public Class DevicesTests
                        "UPDATE StationProgrammableKeys SET field_device_id = 102, type_id = 7 WHERE device_id = 103 AND station_programmable_key_id = 3;" &
                        "UPDATE Stations SET alternate_message_source_device_id = 102, emergency_device_id = 102, attendant_device_id = 102 WHERE device_id = 103")
 
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kDigitalPhoneArea, Change({101, 102}, {"1001", "1002"}, Nothing))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kDigitalPhoneArea, Change({101, 102}, {"1001", "1002"}, Nothing))
 
         Assert.Equal({"600|1|103"}, Rows(strDb, "SELECT * FROM HuntGroupMembers"))
         ' Forwarding points fall back to device 1 and move behind the others.
@@ -376,7 +376,7 @@ Public Class DevicesTests
         Add(strDb, FolderAreaCodes.kReceptionStationArea, {104, "1204"})
         Add(strDb, FolderAreaCodes.kVoiceMailPortArea, {504, "1204", True}, {505, "1205", True})
 
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kReceptionStationArea, Change({104}, {"1204"}, {"1203"}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kReceptionStationArea, Change({104}, {"1204"}, {"1203"}))
 
         Assert.Equal({"104|1203", "504|1203", "505|1205"}, Rows(strDb, "SELECT device_id, extension FROM Devices WHERE device_id > 100"))
         Assert.Equal("A1:21:00:00:12:A3", Scalar(strDb, "SELECT device_mac_address FROM IPNetworkConfigurations WHERE device_id = 104"))

@@ -19,13 +19,13 @@ Public Class NetworkDeviceTests
     ''' </summary>
     Private Function AddRenameDelete(ByVal lFolder As Integer, ByVal arrRows As Object(,), ByVal newExtensions() As Object, Optional ByVal lDeleteId As Integer = 0, Optional ByVal strSql As String = "") As String
         Dim strDb = NewDatabase("Default.accdb", strSql)
-        Task(strDb, AcsTaskId.kTaskInsertDevice, lFolder, arrRows)
+        TaskSucceeds(strDb, AcsTaskId.kTaskInsertDevice, lFolder, arrRows)
         Dim ids = Rows(strDb, "SELECT device_id FROM Devices WHERE device_id > 8 ORDER BY 1").Select(Function(s) CObj(CInt(s))).ToArray()
         Dim oldExtensions = Rows(strDb, "SELECT extension FROM Devices WHERE device_id > 8 ORDER BY device_id").Cast(Of Object)().ToArray()
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, lFolder, Change(ids, oldExtensions, newExtensions))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, lFolder, Change(ids, oldExtensions, newExtensions))
         If lDeleteId = 0 Then lDeleteId = ids(0)
         Dim strExtension = Scalar(strDb, "SELECT extension FROM Devices WHERE device_id = " & lDeleteId)
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, lFolder, Change({lDeleteId}, {strExtension}, Nothing))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, lFolder, Change({lDeleteId}, {strExtension}, Nothing))
         Return strDb
     End Function
 
@@ -92,7 +92,7 @@ Public Class NetworkDeviceTests
     <Fact>
     Public Sub FeatureCodesAreRenamedButNotDeleted()
         Dim strDb = NewDatabase("Default.accdb")
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kFeatureCodeArea, Change({7}, {"355"}, {"356"}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kFeatureCodeArea, Change({7}, {"355"}, {"356"}))
 
         ' The refusal is shown and its error returned.
         Dim boxes As List(Of String) = Nothing
@@ -104,10 +104,10 @@ Public Class NetworkDeviceTests
     <Fact>
     Public Sub DssDevicesAreAddedAndDeleted()
         Dim strDb = NewDatabase("Default.accdb")
-        Task(strDb, AcsTaskId.kTaskInsertDevice, FolderAreaCodes.kDssDeviceArea, New Object(,) {{0, "DSS1", 1, 2, 1}, {0, "DSS2", 1, 3, 2}})
+        TaskSucceeds(strDb, AcsTaskId.kTaskInsertDevice, FolderAreaCodes.kDssDeviceArea, New Object(,) {{0, "DSS1", 1, 2, 1}, {0, "DSS2", 1, 3, 2}})
 
         ' A DSS device has no extension to change: task 2 deletes it.
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kDssDeviceArea, Change({9}, {"DSS1"}, {"DSS9"}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kDssDeviceArea, Change({9}, {"DSS1"}, {"DSS9"}))
 
         Assert.Equal({"10|DSS2|653"}, Rows(strDb, NewDevices))
         Assert.Equal({"10|1|3|2"}, Rows(strDb, "SELECT device_id, board_id, port, circuit FROM PhysicalDevices"))
@@ -196,7 +196,7 @@ Public Class NetworkDeviceTests
             "INSERT INTO UserExtensionListExtensions VALUES (5, 9);" &
             "UPDATE Stations SET alternate_message_source_device_id = 9, outgoing_device_id = 9 WHERE device_id = 8;")
 
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kOffNodeDeviceArea, Change({9}, {"5001"}, Nothing))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kOffNodeDeviceArea, Change({9}, {"5001"}, Nothing))
 
         Assert.Empty(Rows(strDb, NewDevices))
         Assert.Empty(Rows(strDb, "SELECT * FROM OffNodeStations"))
@@ -218,11 +218,11 @@ Public Class NetworkDeviceTests
             "INSERT INTO Mailboxes (device_id, associated_flag) VALUES (50, -1), (51, -1), (52, 0);")
 
         ' A device id that is not there (99) is skipped.
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kSIPPhoneArea, Change({9, 99, 10}, {"2001", "2099", "2002"}, {"3001", "3099", "3002"}))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kSIPPhoneArea, Change({9, 99, 10}, {"2001", "2099", "2002"}, {"3001", "3099", "3002"}))
         Assert.Equal({"9|3001", "10|3002", "50|3001", "51|3002", "52|3002"}, Rows(strDb, "SELECT device_id, extension FROM Devices WHERE device_id > 8 ORDER BY 1"))
 
         ' Deleting phone 10 deletes its extension ID and returns its mailbox to the local node.
-        Task(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kSIPPhoneArea, Change({10}, {"3002"}, Nothing))
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kSIPPhoneArea, Change({10}, {"3002"}, Nothing))
         Assert.Equal({"9|3001|1|-1", "50|3001|30|-1", "51|3002|1|0"}, Rows(strDb, "SELECT Devices.device_id, extension, node_id, ifnull(associated_flag, -1) FROM Devices LEFT JOIN Mailboxes ON Devices.device_id = Mailboxes.device_id WHERE Devices.device_id > 8 ORDER BY 1"))
     End Sub
 

@@ -106,7 +106,7 @@ Public Module TestDatabase
     End Function
 
     ''' <summary>Runs one task and asserts that it succeeded without a message box.</summary>
-    Public Sub Task(ByVal strDb As String, ByVal lTaskId As Integer, ByVal lFolderType As Integer, ByVal arrTaskData As Object)
+    Public Sub TaskSucceeds(ByVal strDb As String, ByVal lTaskId As Integer, ByVal lFolderType As Integer, ByVal arrTaskData As Object)
         Dim boxes As List(Of String) = Nothing
         Xunit.Assert.Equal(0, TaskResult(strDb, lTaskId, lFolderType, arrTaskData, boxes))
         Xunit.Assert.Empty(boxes)
