@@ -52,7 +52,8 @@ Public Class ConversionTests
 
     Friend Shared Function Convert(ByVal strSite As String, Optional ByVal strHardware As String = "0", Optional ByVal onLine As Action(Of String) = Nothing) As List(Of String)
         Dim strLog As String = Path.Combine(Path.GetDirectoryName(strSite), "convert.log")
-        Return StandIn("convert t" & Process.GetCurrentProcess().Id & " " & strSite & " " & Target & " " & strHardware & " " & strLog & " Verbose", onLine)
+        ' Each conversion has a pipe of its own, so one left running by a failed test blocks no other.
+        Return StandIn("convert t" & Guid.NewGuid().ToString("N") & " " & strSite & " " & Target & " " & strHardware & " " & strLog & " Verbose", onLine)
     End Function
 
     Private Shared Function Deltas(ByVal frames As List(Of String)) As String()
