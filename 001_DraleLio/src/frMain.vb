@@ -936,12 +936,17 @@ Exit Sub
             End If
         End If
 
+        AnalyzeVoiceMail()
+
+        If (m_bAbort) Then
+            GoTo Cleanup
+        End If
 
         Dim strTemp As String
         Dim rs As Microsoft.Office.Interop.Access.Dao.Recordset
 
 
-        ' Values 0 to 10 set the target board type. Value 0 keeps the source board type.
+        ' Values 0 to 11 set the target board type. Value 0 keeps the source board type.
         Select Case m_nCabinetUpgrade
             Case 0
                 strTemp = "SELECT [type_id] FROM [Boards] WHERE [board_id] = 8"
@@ -957,7 +962,7 @@ Exit Sub
 
             Case 3
                 m_nTargetCPUType = 990
-            Case 4, 5, 6, 7, 8, 9, 10
+            Case 4, 5, 6, 7, 8, 9, 10, 11
                 m_nTargetCPUType = 1270
 
         End Select

@@ -38,7 +38,7 @@ Public Class ConversionTests
     End Function
 
     ''' <summary>A new folder holding the test source (plus the tests/data SQL files named) and its .dbs.</summary>
-    Private Shared Function NewSource(Optional ByVal strMore As String = "", Optional ByVal strSql As String = "") As String
+    Friend Shared Function NewSource(Optional ByVal strMore As String = "", Optional ByVal strSql As String = "") As String
         If Not s_bRegistered Then
             StandIn("register " & Target & " " & Path.Combine(s_strRegistry, "v639"))
             s_bRegistered = True
@@ -50,7 +50,7 @@ Public Class ConversionTests
         Return strSite
     End Function
 
-    Private Shared Function Convert(ByVal strSite As String, Optional ByVal strHardware As String = "0", Optional ByVal onLine As Action(Of String) = Nothing) As List(Of String)
+    Friend Shared Function Convert(ByVal strSite As String, Optional ByVal strHardware As String = "0", Optional ByVal onLine As Action(Of String) = Nothing) As List(Of String)
         Dim strLog As String = Path.Combine(Path.GetDirectoryName(strSite), "convert.log")
         Return StandIn("convert t" & Process.GetCurrentProcess().Id & " " & strSite & " " & Target & " " & strHardware & " " & strLog & " Verbose", onLine)
     End Function
