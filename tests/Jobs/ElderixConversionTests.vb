@@ -80,16 +80,16 @@ Public Class ElderixConversionTests
     End Sub
 
     ''' <summary>
-    ''' Converts the source with hardware value 1 on a new display while the user's part is
+    ''' Converts the source with hardware value 1 (or strHardware) on a new display while the user's part is
     ''' played here: strBox answered, the layout laid out once the screen is up, then Finish and its
     ''' confirmation. Returns the frames.
     ''' </summary>
-    Private Function Convert(ByVal strSite As String, ByVal layout As Action(Of Screen), Optional ByVal strBox As String = Nothing, Optional ByVal bFinish As Boolean = True) As List(Of String)
+    Private Function Convert(ByVal strSite As String, ByVal layout As Action(Of Screen), Optional ByVal strBox As String = Nothing, Optional ByVal bFinish As Boolean = True, Optional ByVal strHardware As String = "1") As List(Of String)
         Dim xvfb As Process = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1280x1024x24") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim strOldDisplay As String = Environment.GetEnvironmentVariable("DISPLAY")
         Environment.SetEnvironmentVariable("DISPLAY", ":" & xvfb.StandardOutput.ReadLine())
         Try
-            Dim conversion As Task(Of List(Of String)) = Task.Run(Function() ConversionTests.Convert(strSite, "1"))
+            Dim conversion As Task(Of List(Of String)) = Task.Run(Function() ConversionTests.Convert(strSite, strHardware))
             If strBox IsNot Nothing Then Answer(strBox)
             Dim s As New Screen()
             layout(s)
@@ -131,7 +131,7 @@ Public Class ElderixConversionTests
         ' connection, excluded, and the options card went, slot 7 holds the IP devices' board.
         Assert.Equal({"1|262", "2|1006", "3|262", "4|255", "5|262", "6|262", "7|845", "10|885", "11|998"},
                      Rows(strSite, "SELECT slot_number, type_id FROM Boards WHERE slot_number <= 11 AND slot_number <> 8 AND slot_number <> 9 ORDER BY 1"))
-        Assert.Equal({"4000|2|1|1", "4001|2|1|2", "1100|4|1|1", "1101|4|2|1", "1102|4|3|1", "IC01|7|1|1", "PP100|8|1|1", "1500|8|2|1", "PP170|8|3|1",
+        Assert.Equal({"4000|2|1|1", "4001|2|1|2", "1100|4|1|1", "1101|4|2|1", "1102|4|3|1", "P6001|7|1|1", "PP100|8|1|1", "1500|8|2|1", "PP170|8|3|1",
                       "3000|10|1|1", "3001|10|2|1", "2000|11|1|1", "2001|11|2|1"}, Rows(strSite, Places))
         Assert.Equal("0", Scalar(strSite, "SELECT count(*) FROM Devices WHERE device_id IN (31, 37)"))
 
@@ -184,7 +184,7 @@ Public Class ElderixConversionTests
         Assert.Equal("DONE ", frames.Last())
 
         Assert.Equal({"1|885", "2|262", "3|1006"}, Rows(strSite, "SELECT slot_number, type_id FROM Boards WHERE slot_number <= 3 ORDER BY 1"))
-        Assert.Equal({"3000|1|1|1", "3001|1|2|1", "4000|3|1|1", "4001|3|1|2", "IC01|7|1|1", "PP100|8|1|1", "1500|8|2|1", "PP170|8|3|1", "2000|11|1|1", "2001|11|2|1"},
+        Assert.Equal({"3000|1|1|1", "3001|1|2|1", "4000|3|1|1", "4001|3|1|2", "P6001|7|1|1", "PP100|8|1|1", "1500|8|2|1", "PP170|8|3|1", "2000|11|1|1", "2001|11|2|1"},
                      Rows(strSite, Places))
         ' The moved port is a T1 port of Bay 3's module, with the T1 card's line settings.
         Assert.Equal("1|1043|2|0", Scalar(strSite, "SELECT f.port, f.port_type_id, f.port_enum, t.line_build_out_id FROM PortFolders f JOIN Boards b ON b.board_id = f.board_id JOIN T1E1Ports t ON t.board_id = f.board_id AND t.port = f.port WHERE b.slot_number = 3"))
@@ -221,6 +221,23 @@ Public Class ElderixConversionTests
         ' view were deleted.
         Assert.Equal("75|0", Scalar(strSite, "SELECT count(*), (SELECT count(*) FROM PhysicalDevices p JOIN Devices d ON d.device_id = p.device_id WHERE d.device_type = 741) FROM Devices WHERE device_type = 741"))
         Assert.Equal("0", Scalar(strSite, "SELECT count(*) FROM Devices WHERE device_id IN (20, 21, 22) OR extension = '6073'"))
+    End Sub
+
+    <Fact>
+    Public Sub UpgradesToTheHxControllerAndDeletesTheCardsLeftBehind()
+        ' Hardware value 11: the layout, then the 5400-to-5600 and 5000 CP HX steps.
+        Dim strSite As String = ConversionTests.NewSource("elderix.sql")
+        Dim frames As List(Of String) = Convert(strSite, Sub(s) s.Drag(2, 7), strHardware:="11")   ' single line card onto the Single Line Ports
+        Assert.Equal("DONE ", frames.Last())
+        Assert.Contains("STATUS Upgrading to 5000 CP HX Controller...", frames)
+
+        ' The HX CPU in slot 8 with its IP module in slot 9; the single line card on its ports;
+        ' the cards left in the Elderix view went with their devices.
+        Assert.Equal({"7|845", "8|1270", "9|845"}, Rows(strSite, "SELECT slot_number, type_id FROM Boards WHERE slot_number BETWEEN 7 AND 9 ORDER BY 1"))
+        Assert.Equal({"P6001|7|1|1", "PP100|8|1|1", "1500|8|2|1", "PP170|8|3|1", "P6002|9|1|1", "2000|11|1|1", "2001|11|2|1"}, Rows(strSite, Places))
+        Assert.Equal("0", Scalar(strSite, "SELECT count(*) FROM Devices WHERE device_id IN (20, 21, 22, 25, 26, 27, 28, 31)"))
+        ' The 5400-to-5600 step's floors.
+        Assert.Equal("30|6", Scalar(strSite, "SELECT f.all_ring_hg_setup_request_priority_threshold, c.ip_networking_channels FROM Flags f, IPChannelAllocations c"))
     End Sub
 
     <Fact>

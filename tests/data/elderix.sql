@@ -12,7 +12,7 @@ INSERT INTO Devices (device_id, extension, device_type, node_id, description, Us
   (23, '2000', 120, 2, '', ''), (24, '2001', 120, 2, '', ''),
   (25, '3000', 123, 2, '', ''), (26, '3001', 123, 2, '', ''),
   (27, '4000', 123, 2, '', ''), (28, '4001', 120, 2, '', ''),
-  (29, '5000', 741, 2, '', ''), (30, '5001', 741, 2, '', ''), (31, 'IC01', 695, 2, '', ''),
+  (29, '5000', 741, 2, '', ''), (30, '5001', 741, 2, '', ''), (31, 'P6001', 695, 2, '', ''),
   (32, 'PP100', 138, 2, '', ''), (33, 'PP028', 746, 2, 'IP network group', ''), (34, '7000', 0, 2, 'Mailbox', ''),
   (35, 'TG1', 129, 2, 'Trunk group', ''), (36, 'P0002', 131, 2, 'Auto: All Keysets', ''), (37, 'P0001', 133, 2, 'Def DB: All Stations', '');
 CREATE TABLE PhysicalDevices (device_id LONG PRIMARY KEY, board_id BYTE DEFAULT 0, port BYTE DEFAULT 0, circuit BYTE DEFAULT 0);
@@ -48,6 +48,8 @@ CREATE TABLE SoftwareLicenseInfo (cat_A_endpoints LONG DEFAULT 0, max_devices LO
 INSERT INTO SoftwareLicenseInfo VALUES (8, 64);
 CREATE TABLE Flags (all_ring_hg_setup_request_priority_threshold LONG DEFAULT 0);
 INSERT INTO Flags VALUES (10);
+CREATE TABLE IPChannelAllocations (ip_channel_allocation_id LONG DEFAULT 0, ip_networking_channels LONG DEFAULT 0);
+INSERT INTO IPChannelAllocations VALUES (1, 4);
 CREATE TABLE TimersAndLimits (lsgs_caller_id_relay_hold_timer LONG DEFAULT 0, lsgs_caller_id_ring_idle_timer LONG DEFAULT 0, lsgs_trunk_ring_detection_timer LONG DEFAULT 0);
 INSERT INTO TimersAndLimits VALUES (2500, 9, 9);
 CREATE TABLE IPCallConfigurations (call_configuration_id LONG PRIMARY KEY, echo_suppression_sensitivity_level SHORT DEFAULT 0);
