@@ -299,12 +299,15 @@ ErrorHandler:
         Dim blnHasKey As Boolean
         Dim lngOrder As Integer
         Dim rcdOrdered As Access.Dao.Recordset
+        Dim intErrNumber As Integer
+        Dim strErrDescription As String
         rcdOrdered = dbDatabase.OpenRecordset(strTable)
+        On Error GoTo ErrorHandler
         'get out if no records
         If rcdOrdered.EOF Then GoTo ExitProc
+        blnHasKey = strKey <> ""
         'get out if no keys in the table
-        If IsDBNull(rcdOrdered.Fields(strKey).Value) Then GoTo ExitProc
-        blnHasKey = Not IsNothing(strKey)
+        If blnHasKey AndAlso IsDBNull(rcdOrdered.Fields(strKey).Value) Then GoTo ExitProc
         ' Negative values are written first and flipped in the second pass, so no intermediate
         ' value equals a positive order value already in the table.
         lngOrder = -1
@@ -331,5 +334,14 @@ ErrorHandler:
 ExitProc:
         rcdOrdered.Close()
         Exit Sub
+ErrorHandler:
+        intErrNumber = Err.Number
+        strErrDescription = Err.Description
+        Resume CloseOnError
+CloseOnError:
+        On Error Resume Next
+        rcdOrdered.Close()
+        On Error GoTo 0
+        Err.Raise(intErrNumber, "DBAccessServer.RenumberOrdered_GenericTable", strErrDescription)
     End Sub
 End Module
