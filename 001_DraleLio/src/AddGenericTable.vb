@@ -27,12 +27,12 @@ Friend Class AddGenericTable
 
         ' The recordset is reopened only when the table name changes.
         If strTable <> m_strLastTable Then
-            m_strLastTable = strTable
             ' On the first call the recordset is Nothing, so the error from Close is ignored.
             On Error Resume Next
             m_rcdGenericTable.Close()
             On Error GoTo ErrorHandler
             m_rcdGenericTable = dbDatabase.OpenRecordset(strTable, Access.Dao.RecordsetTypeEnum.dbOpenTable, Access.Dao.RecordsetOptionEnum.dbAppendOnly)
+            m_strLastTable = strTable
         End If
         With m_rcdGenericTable
             .AddNew()
@@ -112,7 +112,7 @@ ErrorHandler:
             If blnHasKey Then
                 Call Add(dbDatabase, strTable, varKey, (i - intCurrentLowerBound) + intPosition, arrValues(i))
             Else
-                Call Add(dbDatabase, strTable, (i - intCurrentLowerBound) + 1 + intPosition, arrValues(i))
+                Call Add(dbDatabase, strTable, (i - intCurrentLowerBound) + intPosition, arrValues(i))
             End If
         Next i
     End Sub
