@@ -466,7 +466,9 @@ L1:
                 End If
                 rs1.MoveNext()
             Loop
+            rs1.Close()
         End If
+        rs.Close()
 
     End Sub
 
