@@ -178,7 +178,7 @@ PROC_ERR:
 
                                             With rstFPointUpdate
                                                 If Not .EOF Then
-                                                    intFPointNum = CShort(.Fields("forwarding_path_id").Value)
+                                                    intFPointNum = CShort(rstTableUpdate.Fields("forwarding_path_id").Value)
                                                 Else
                                                     Err.Raise(vbObjectError + 1, "DBAccessServer.Cleanup", "Invalid operation")
                                                     GoTo PROC_EXIT
@@ -266,6 +266,7 @@ PROC_EXIT:
 
 PROC_ERR:
         If HandleException("Process") Then Resume
+        If Not rstTableUpdate Is Nothing Then rstTableUpdate.Close()
         Resume PROC_EXIT
 
     End Sub
@@ -294,7 +295,7 @@ PROC_ERR:
                         ' 3 is raised if it does not exist.
                         .Seek("=", "PP011")
 
-                        If .NoMatch = True Then Err.Raise(3)
+                        If .NoMatch = True Then .Close() : Err.Raise(3)
 
                         objNewValue = rstQuery.Fields("device_id").Value
 
