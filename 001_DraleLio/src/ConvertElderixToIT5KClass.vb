@@ -69,6 +69,8 @@ Friend Class ConvertElderixToIT5KClass
 		Dim nT1BoardCount As Integer
 		Dim objTask As Object
 		Dim strMessage As String
+		Dim strPortTable As String
+		Dim qdfPort As DAO.QueryDef
 
 		nT1BoardCount = 0
 		rstBoards = m_dbTarget. _
@@ -88,6 +90,7 @@ Friend Class ConvertElderixToIT5KClass
 			If Not rstDevice.EOF Then
 				m_strIPConnExtension = CStr(rstDevice.Fields("extension").Value)
 			End If
+			rstDevice.Close()
 		End If
 
 		' Delete all Elderix boards and devices.
@@ -146,6 +149,7 @@ Friend Class ConvertElderixToIT5KClass
 				rstBoards = m_dbTarget. _
 				 OpenRecordset("SELECT * FROM [Boards] WHERE [board_id] = " & CStr(nNewBoardID))
 				If rstBoards.EOF Then
+					rstBoards.Close()
 					m_dbTarget.Execute( _
 					 "UPDATE [BoardsInformation] SET [board_id] = " & CStr(nNewBoardID) & _
 					  " WHERE [board_id] = " & rstBoardsInformation.Fields("board_id").Value)
@@ -158,13 +162,23 @@ Friend Class ConvertElderixToIT5KClass
 					m_dbTarget.Execute( _
 					 "UPDATE [T1ISDNBoards] SET [board_id] = " & CStr(nNewBoardID) & _
 					  " WHERE [board_id] = " & rstBoardsInformation.Fields("board_id").Value)
-					' The Boards row is renumbered last because the four UPDATE statements above
+					For Each strPortTable In New String() {"PortFolders", "PortsErrorUpdate", "PortsInfo", "ISDNPorts", _
+					 "T1E1Ports", "PRIPorts", "T1CallType", "T1DailyErrorCounts", "T1HourlyErrorCounts", "NodeTrunkGroups"}
+						qdfPort = m_dbTarget.CreateQueryDef("", "PARAMETERS pNewBoardID Short, pOldBoardID Short; " & _
+						 "UPDATE [" & strPortTable & "] SET [board_id] = pNewBoardID WHERE [board_id] = pOldBoardID")
+						qdfPort.Parameters("pNewBoardID").Value = nNewBoardID
+						qdfPort.Parameters("pOldBoardID").Value = rstBoardsInformation.Fields("board_id").Value
+						qdfPort.Execute()
+						qdfPort.Close()
+					Next
+					' The Boards row is renumbered last because the UPDATE statements above
 					' find their rows by its current board_id.
 					rstBoardsInformation.Edit()
 					rstBoardsInformation.Fields("board_id").Value = nNewBoardID
 					rstBoardsInformation.Update()
 					Exit For
 				End If
+				rstBoards.Close()
 			Next
 			rstBoardsInformation.MoveNext()
 		End While
@@ -831,6 +845,7 @@ ERROR_ConvertBoardsAndDevices:
 								rstKeysets.Fields("attached_device_type_id").Value = 0
 								rstKeysets.Update()
 							End If
+							rstKeysets.Close()
 						End If
 
 						rstIPDevice = m_dbTarget.OpenRecordset("IPDevices")
@@ -987,6 +1002,7 @@ ExitHere:
 					 rstPort.Fields("device_id").Value, 199)
 					rstPort.MoveNext()
 				End While
+				rstPort.Close()
 		End Select
 
 		Dim arrBoards(0) As Object
@@ -1401,6 +1417,7 @@ ExitHere:
 								DeleteBRIPort(nBoardID, nPort, False)
 							End If
 						End If
+						rpi.Close()
 					End If
 				Else
 					If IsMultiDevicePort(nodDevice.Name) Then
@@ -1476,6 +1493,7 @@ ExitHere:
 				rstDeviceType = _
 				 m_dbTarget.OpenRecordset( _
 				  "SELECT [device_type] FROM [Devices] WHERE [device_id] = " & CStr(lDeviceID))
+				rstDeviceType.Close()
 				' For board type 882, the first circuit carries its port rows to the new position
 				' by swapping, so port settings follow the device. The second circuit on the same
 				' port finds them already in place.
