@@ -45,33 +45,40 @@ Friend Class FieldBinding
             ' Data types changed
             If m_bTypeChanged Then
 
-                ' A target type not listed here is left unassigned and raises no report.
-                Select Case m_fieldTarget.Type
-                    Case dbText
-                        m_fieldTarget.Value = CStr(m_fieldSource.Value)
+                ' A target type not listed here is copied as is; a failed copy is reported below.
+                If IsDBNull(m_fieldSource.Value) Then
+                    m_fieldTarget.Value = m_fieldSource.Value
+                Else
+                    Select Case m_fieldTarget.Type
+                        Case dbText
+                            m_fieldTarget.Value = CStr(m_fieldSource.Value)
 
-                    Case dbBoolean
-                        m_fieldTarget.Value = CBool(m_fieldSource.Value)
+                        Case dbBoolean
+                            m_fieldTarget.Value = CBool(m_fieldSource.Value)
 
-                    Case dbInteger
-                        m_fieldTarget.Value = CShort(m_fieldSource.Value)
+                        Case dbInteger
+                            m_fieldTarget.Value = CShort(m_fieldSource.Value)
 
-                    Case dbLong
-                        m_fieldTarget.Value = CInt(m_fieldSource.Value)
+                        Case dbLong
+                            m_fieldTarget.Value = CInt(m_fieldSource.Value)
 
-                    Case dbByte
-                        m_fieldTarget.Value = CByte(m_fieldSource.Value)
+                        Case dbByte
+                            m_fieldTarget.Value = CByte(m_fieldSource.Value)
 
-                    Case dbSingle
-                        m_fieldTarget.Value = CSng(m_fieldSource.Value)
+                        Case dbSingle
+                            m_fieldTarget.Value = CSng(m_fieldSource.Value)
 
-                    Case dbDouble
-                        m_fieldTarget.Value = CDbl(m_fieldSource.Value)
+                        Case dbDouble
+                            m_fieldTarget.Value = CDbl(m_fieldSource.Value)
 
-                    Case dbDate
-                        m_fieldTarget.Value = CDate(m_fieldSource.Value)
+                        Case dbDate
+                            m_fieldTarget.Value = CDate(m_fieldSource.Value)
 
-                End Select
+                        Case Else
+                            m_fieldTarget.Value = m_fieldSource.Value
+
+                    End Select
+                End If
 
                 If Err.Number Then
                     ' Cleared first so this error does not show up in a later check.
