@@ -170,6 +170,7 @@ Friend Class MetaDatabaseClass
 
         bWroteWarning = False
         ' Edit applies to the current record, which right after opening is the first one.
+        If Not m_rs Is Nothing Then m_rs.Close()
         m_rs = m_dbTarget.OpenRecordset("MetaDatabase")
 
         ' Edit comes before the loop so that every task's Update runs while the record is in edit
@@ -217,13 +218,14 @@ Done:
         bOK = True
 
         ' The source MetaDatabase record supplies the values compared against each task's maximum.
+        If Not m_rs Is Nothing Then m_rs.Close()
         m_rs = m_dbSource.OpenRecordset("MetaDatabase")
 
         'For each metaDatabaseClass field to validate,
         For Each MetaDatabaseTask In m_colValidatableMetaDatabaseTasks
 
             'Compare the Meta database Version numbers against the target Meta Database version numbers.
-            If ((m_majorTgtVersion >= MetaDatabaseTask.m_nMajorVersion) And (m_minorTgtVersion >= MetaDatabaseTask.m_nMinorVersion) And (m_dbTgtVersion >= MetaDatabaseTask.m_nDBVersion)) Then
+            If ((m_majorTgtVersion > MetaDatabaseTask.m_nMajorVersion) Or ((m_majorTgtVersion = MetaDatabaseTask.m_nMajorVersion) And ((m_minorTgtVersion > MetaDatabaseTask.m_nMinorVersion) Or ((m_minorTgtVersion = MetaDatabaseTask.m_nMinorVersion) And (m_dbTgtVersion >= MetaDatabaseTask.m_nDBVersion))))) Then
 
                 'If Meta database tasks don't allow values greater than the target Default value and
                 'If the source database's Meta database value is greater than the target's allowed MAX value
@@ -251,6 +253,7 @@ Done:
                             End If
                         End If
                     End If
+                    rs.Close()
                 End If
             End If
             ' A failure does not stop the loop, so every overflow is reported in one run. Only
