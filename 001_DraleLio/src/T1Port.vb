@@ -64,14 +64,17 @@ ErrHandler:
             qdfBoardPort.Parameters(0).Value = nRefClockListType
             rstBoardPort = qdfBoardPort.OpenRecordset(Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenForwardOnly)
         End If
-        If rstBoardPort.EOF = False Then
-            ' CByte raises an error for a value above 255 or a Null, and DoTask's handler catches
-            ' it.
-            nMaxRTPIndex = CByte(rstBoardPort.Fields("MaxOfOrder").Value)
-        Else
-            nMaxRTPIndex = 0
-        End If
-        rstBoardPort.Close()
+        Try
+            If rstBoardPort.EOF = False Then
+                ' CByte raises an error for a value above 255 or a Null, and DoTask's handler catches
+                ' it.
+                nMaxRTPIndex = CByte(rstBoardPort.Fields("MaxOfOrder").Value)
+            Else
+                nMaxRTPIndex = 0
+            End If
+        Finally
+            rstBoardPort.Close()
+        End Try
 
         strSQL = "UPDATE PortsInfo SET PortsInfo.reference_clock_list_type = " & nRefClockListType
         strSQL = strSQL & " WHERE PortsInfo.board_id = " & nBoardID
