@@ -29,6 +29,7 @@ Class actCPUDevices
         ' The board in slot 8 must exist. Reading Fields on an empty recordset raises an error.
         ' Its board_id becomes the board for both port devices below.
         nCardType = CShort(rsBoards.Fields("board_id").Value)
+        rsBoards.Close()
         frMain.IncrementProgress()
         ' rsModems holds PhysicalDevices and rsTGs holds Modems. Later, rsTGs is reopened on
         ' TrunkGroups.
@@ -63,6 +64,7 @@ Class actCPUDevices
             rsTGs.Fields("device_id").Value = nDevID
             rsTGs.Update()
 
+            rsTGs.Close()
             rsTGs = m_dbTarget.OpenRecordset("TrunkGroups")
             ' With no trunk groups, nTGID stays 0, and 0 is written as the outgoing and emergency
             ' device.
@@ -75,10 +77,12 @@ Class actCPUDevices
             rsStations.Update()
 
             '   also add rows to these related tables
+            rsStations.Close()
             rsStations = m_dbTarget.OpenRecordset("StationForwardInformation")
             rsStations.AddNew()
             rsStations.Fields("device_id").Value = nDevID
             rsStations.Update()
+            rsStations.Close()
             rsStations = m_dbTarget.OpenRecordset("StationProgrammableKeys")
             ' Nine programmable keys (1-9), all type 101, followed by ten speed dial slots (1-10).
             For keyNum = 1 To 9
@@ -89,6 +93,7 @@ Class actCPUDevices
                 rsStations.Update()
             Next
 
+            rsStations.Close()
             rsStations = m_dbTarget.OpenRecordset("StationSpeedDialNumbers")
             For keyNum = 1 To 10
                 rsStations.AddNew()
@@ -97,10 +102,12 @@ Class actCPUDevices
                 rsStations.Update()
             Next
 
+            rsStations.Close()
             rsStations = m_dbTarget.OpenRecordset("SingleLines")
             rsStations.AddNew()
             rsStations.Fields("device_id").Value = nDevID
             rsStations.Update()
+            rsStations.Close()
 
             If m_strLogFile <> "" Then m_ioLogFile.WriteLine("    Created Modem (x" & strStationExt & ")")
 
@@ -173,11 +180,13 @@ Class actCPUDevices
 
 
         ' Setup the new IPSS Setting table
+        rsTemp.Close()
         rsTemp = m_dbTarget.OpenRecordset("IPSSettings")
         rsTemp.AddNew()
         ' The table gets a single row with id 1.
         rsTemp.Fields("ips_setting_id").Value = 1
         rsTemp.Update()
+        rsTemp.Close()
 
         frMain.IncrementProgress()
 
@@ -186,6 +195,10 @@ Class actCPUDevices
         TransferTableData(m_dbDefault, "IPChannelAllocations", m_dbTarget, "IPChannelAllocations", "ip_channel_allocation_id", False, 0, True, False)
 
         frMain.IncrementProgress()
+
+        rsDevs.Close()
+        rsModems.Close()
+        rsTGs.Close()
 
     End Sub
 
