@@ -18,9 +18,11 @@ Class actEndpoints
                 ' the keyset.
                 rsTemp2 = m_dbTarget.OpenRecordset("SELECT [extension] FROM [Devices] WHERE [device_id] = " & rsTemp.Fields("device_id").Value)
                 m_ioLogFile.WriteLine("    For " & m_strDigitalEndpointText & " " & rsTemp2.Fields("extension").Value & ": Attached Device was converted from Desktop Interface to None")
+                rsTemp2.Close()
             End If
             rsTemp.MoveNext()
         Loop
+        rsTemp.Close()
         frMain.IncrementProgress()
     End Sub
 
