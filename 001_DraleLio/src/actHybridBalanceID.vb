@@ -20,6 +20,7 @@ Class actHybridBalanceID
                     rsTemp2 = m_dbTarget.OpenRecordset("SELECT * FROM [Devices] WHERE [device_id] = " & rsTemp.Fields("device_id").Value)
                     ' The log runs before Edit, so the original value is recorded.
                     m_ioLogFile.WriteLine("    For Loop Start " & rsTemp2.Fields("extension").Value & ": Hybrid Balance ID was changed from " & rsTemp.Fields("hybrid_balance_id").Value & " to " & nHybridBalance)
+                    rsTemp2.Close()
                 End If
                 rsTemp.Edit()
                 rsTemp.Fields("hybrid_balance_id").Value = nHybridBalance
@@ -27,6 +28,7 @@ Class actHybridBalanceID
             End If
             rsTemp.MoveNext()
         Loop
+        rsTemp.Close()
 
         frMain.IncrementProgress()
 
