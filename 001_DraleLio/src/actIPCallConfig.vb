@@ -64,6 +64,8 @@ Friend Class actIPCallConfig
                             szOption = "G.711 A-Law"
                         Case 2
                             szOption = "G.729"
+                        Case Else
+                            szOption = CStr(rs1.Fields("dtmf_encoding_setting").Value)
                     End Select
 
                     ' The device lookup is needed only to put the extension in the log, so it runs
