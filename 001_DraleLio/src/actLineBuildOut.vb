@@ -22,6 +22,7 @@ Friend Class actLineBuildOut
                                       Format(rsBoards.Fields("slot_number").Value, "00") & "." & _
                                       Format(rsT1E1Ports.Fields("Port").Value, "00") & _
                                       ": Line Build Out was changed from Auto to 0 dB (DSX-1)")
+                    rsBoards.Close()
 
                 End If
 
