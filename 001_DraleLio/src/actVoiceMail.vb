@@ -138,6 +138,7 @@ Friend Class actVoiceMail
 
                     m_ioLogFile.WriteLine("    For Local Mailbox " & rs2.Fields("extension").Value & _
                                           ": The E-mail Gateway type was changed from E-mail Synchronization to Disabled")
+                    rs2.Close()
                 End If
 
                 rs.MoveNext()
@@ -150,6 +151,8 @@ Friend Class actVoiceMail
             m_dbTarget.Execute("UPDATE [LocalMailboxes] SET [initialized_flag] = " & True)
             WriteWarningToPipeAndLog("All Local Mailboxes will need to be re-initialized and all Voice Mail Recordings re-recorded.")
 
+        Else
+            rs.Close()
         End If
 
         frMain.IncrementProgress()
