@@ -64,9 +64,10 @@ Friend Class delta10130
             rs.Fields("ip_endpoint_channels").Value = nEndpoint
             rs.Fields("ip_fax_channels").Value = 0
             rs.Update()
-            rs.Close()
 
         End If
+
+        rs.Close()
 
         frController.IncrementProgress()
 
