@@ -68,6 +68,14 @@ Friend Class delta112135
                 boardatten = rs.Fields("type_id").Value
             End If
 
+            If rs.Fields("slot_number").Value = "4" And rs.Fields("type_id").Value = "880" Then
+                bWasThree880 = True
+            End If
+
+            If rs.Fields("slot_number").Value = "5" And rs.Fields("type_id").Value = "881" Then
+                bWasThree881 = True
+            End If
+
             If rs.Fields("slot_number").Value = "11" Then
                 nBoardCount = rs.Fields("type_id").Value
             End If
@@ -102,14 +110,14 @@ Friend Class delta112135
             End If
 
             ' Check if some other sequence exists so we modify the board ids for them
-            If rs.Fields("slot_number").Value = "10" And rs.Fields("type_id").Value <> "880" Then
+            If rs.Fields("slot_number").Value = "10" And rs.Fields("type_id").Value <> "880" And bWasThree880 Then
                 ' move everything from 4 to 10 and 5 to 11
                 rs.Fields("type_id").Value = "880"
                 rs.Fields("board_id").Value = "10"
                 bModifyBoards = True
             End If
 
-            If rs.Fields("slot_number").Value = "11" And rs.Fields("type_id").Value <> "881" Then
+            If rs.Fields("slot_number").Value = "11" And rs.Fields("type_id").Value <> "881" And bWasThree881 Then
                 rs.Fields("type_id").Value = "881"
                 rs.Fields("board_id").Value = "11"
                 bModifyBoards = True
