@@ -162,6 +162,9 @@ ErrorHandler:
         End If
 
 EndRoutine:
+        On Error Resume Next
+        If rs IsNot Nothing Then rs.Close()
+        If rs2 IsNot Nothing Then rs2.Close()
 
     End Sub
 
