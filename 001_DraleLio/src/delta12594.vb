@@ -105,6 +105,9 @@ Friend Class delta12594
 
         frController.IncrementProgress()
 exitHere:
+        On Error Resume Next
+        If Not rstBoard Is Nothing Then rstBoard.Close()
+        If Not rstT1E1 Is Nothing Then rstT1E1.Close()
         Exit Sub
 
 errHandler:
