@@ -69,8 +69,9 @@ Friend Class delta126147
                     rstIPDevice.Update()
                 End If
 
-                rstIPDevice.Close()
             End If
+
+            rstIPDevice.Close()
 
             rstDevice.MoveNext()
         Loop
