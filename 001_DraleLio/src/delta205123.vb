@@ -68,8 +68,8 @@ Friend Class delta205123
                     rsIPDev.Fields("remote_server_nat_type").Value = 0
                     rsIPDev.Update(1, False)
                 End If
-                rsIPDev.Close()
             End If
+            rsIPDev.Close()
             rsT.MoveNext()
         End While
         rsT.Close()
