@@ -40,11 +40,12 @@ Friend Class delta207200
             While Not rsIP.EOF
                 rsIP.Edit()
                 nDeviceID = rsIP.Fields("device_id").Value
+                nBoardID = 0
+                nSlot = 0
                 ' find the BoardID of this PRI device
                 rsPD = dbTgt.OpenRecordset("PhysicalDevices")
-                ' A full scan per connection. With several matches, the last one wins. nBoardID is
-                ' not reset per connection, so a device with no match keeps the previous
-                ' connection's board.
+                ' A full scan per connection. With several matches, the last one wins. nBoardID and
+                ' nSlot are reset per connection, so a device with no match uses board 0 and slot 0.
                 While Not rsPD.EOF
                     rsPD.Edit()
                     If rsPD.Fields("device_id").Value = nDeviceID Then
