@@ -84,6 +84,7 @@ Friend Class delta2317
             rsStation.Update(1, False)
             rsStation.MoveNext()
         End While
+        rsStation.Close()
         rsStation = Nothing
         'Populate Trunks DualT configurations
         rsTrunk = dbTgt.OpenRecordset("Trunks")
@@ -162,6 +163,7 @@ Friend Class delta2317
             rsTrunk.Update(1, False)
             rsTrunk.MoveNext()
         End While
+        rsTrunk.Close()
         frController.IncrementProgress()
 Err_Bail:
         Exit Sub
