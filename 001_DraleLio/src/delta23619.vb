@@ -37,6 +37,7 @@ Class delta23619
         frController.IncrementProgress()
 
 HandleWay:
+        If Not rsDest Is Nothing Then rsDest.Close()
         Exit Sub
 
 ErrorHandler:
