@@ -62,6 +62,7 @@ Class delta23643
                 End If
                 rsKeysetKeys.MoveNext()
             Loop
+            rsKeysetKeys.Close()
             rsKeysetKeys = Nothing
 
             ' Opened and closed once per phantom, even when nothing is copied.
