@@ -163,6 +163,10 @@ Class delta2400
         nKeysetCount = rsKeysets.RecordCount()
 
         rsPhantoms = dbTgt.OpenRecordset("QueryPhantoms")
+        If Not rsPhantoms.EOF Then
+            rsPhantoms.MoveLast()
+            rsPhantoms.MoveFirst()
+        End If
         nPhantomCount = rsPhantoms.RecordCount
 
         ' Our new count is the sum of the phatoms and keysets
