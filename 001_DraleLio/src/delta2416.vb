@@ -134,6 +134,10 @@ Class delta2416
         frController.IncrementProgress()
 
 HandleWay:
+        On Error Resume Next
+        If Not recIPSSettings Is Nothing Then recIPSSettings.Close()
+        If Not recIPSPort Is Nothing Then recIPSPort.Close()
+        If Not recIPPort Is Nothing Then recIPPort.Close()
         Exit Sub
 
 ErrorHandler:
