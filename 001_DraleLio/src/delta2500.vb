@@ -370,12 +370,12 @@ End Class
         ' trunks had non-zero gains.
         Do Until rsTrunks.EOF
             rsTrunks.Edit()
-            rsCPInfo.Edit()
 
             If rsTrunks.Fields("transmit_gain").Value <> "0" Or rsTrunks.Fields("receive_gain").Value <> "0" Then
                 ' Any trunk with a non-zero gain sets the flag on the first CPInformation row.
                 ' Nothing here sets it back, so one such trunk is enough.
                 If Not rsCPInfo.EOF Then
+                    rsCPInfo.Edit()
                     rsCPInfo.Fields("defaulted_trunk_gains_on_upgrade").Value = "True"
                     rsCPInfo.Update()
                 End If
@@ -561,6 +561,8 @@ End Class
             End If
             m_dbTarget.Execute("UPDATE [MetaDatabase] SET [sip_peer_trunks] = " & nSIPPeers)
         End If
+        rsMetaDatabase.Close()
+        rsMetaDatabase = Nothing
 
         frController.IncrementProgress()
 
