@@ -138,7 +138,7 @@ Class delta3229
 
         ' MoveLast makes DAO populate the whole recordset so RecordCount gives the full count. The
         ' walk back to BOF then fills the array in descending id order.
-        rsKeysetKeyMaps.MoveLast()
+        If rsKeysetKeyMaps.EOF = False Then rsKeysetKeyMaps.MoveLast()
         ' More than 32767 key maps overflows CShort, and control goes to HandleException.
         Dim nEndOfRecordSet As Short = CShort(rsKeysetKeyMaps.RecordCount)
         Dim nCount As Short
