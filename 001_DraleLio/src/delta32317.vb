@@ -102,6 +102,7 @@ Class delta32317
             Else
                 sPPExt = "PP067"
             End If
+            rsDevices.Close()
             rsDevices = Nothing
             sSql = "SELECT * FROM [Devices] WHERE [device_id] = " & nPPDeviceID
             rsDevices = m_dbTarget.OpenRecordset(sSql)
