@@ -5,7 +5,7 @@
 Class delta5015
 
     Public Function NumOperations() As Short
-        NumOperations = 3
+        NumOperations = 2
         Return NumOperations
     End Function
 
