@@ -106,6 +106,7 @@ Class delta50332
                 rsIVRBaseConfiguration.MoveNext()
             Loop
             rsIVRBaseConfiguration.Close()
+            rsIVRBaseConfiguration = Nothing
         End If
         Call frController.IncrementProgress()
                 
@@ -125,6 +126,7 @@ error_handler:
     ' True from HandleException retries the failing statement. Otherwise the step ends at
     ' safe_exit.
     If HandleException(strHandleException) Then Resume
+    If Not rsIVRBaseConfiguration Is Nothing Then rsIVRBaseConfiguration.Close()
     Resume safe_exit
         
     End Sub
