@@ -182,6 +182,7 @@ Class delta50339
                 rs.MoveNext()
             Loop
             rs.Close()
+            rs = Nothing
         Next
         Call frController.IncrementProgress()
 
@@ -201,6 +202,7 @@ error_handler:
     If HandleException(strHandleException) Then Resume
     ' Leaving through safe_exit keeps the columns already rewritten and skips the rest of the
     ' list.
+    If Not rs Is Nothing Then rs.Close()
     Resume safe_exit
         
     End Sub
