@@ -15,7 +15,7 @@ Class delta5102
     ' inside of this class.
     '-----------------------------------------------------------------------------
 
-        NumOperations = 6
+        NumOperations = 2
 
     End Function
     
@@ -113,6 +113,7 @@ Class delta5102
                 .Update(Dao.UpdateTypeEnum.dbUpdateRegular)
             End If
         End With
+        rsTL.Close()
         
         '----------------------------------------------------------------------------------------------
         'Purpose:     Be sure that a basic password exists for Elderix
