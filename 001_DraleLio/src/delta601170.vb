@@ -126,6 +126,7 @@ Class delta601170
         strSQLCOTrunk = "SELECT * FROM COTrunkGroups INNER JOIN Devices ON COTrunkGroups.device_id = Devices.device_id" & _
         " WHERE Devices.device_type = 1096"
         'create the recordset for the original CO Trunk Group devices
+        rs.Close()
         rs = dbTgt.OpenRecordset(strSQLCOTrunk)
         
         Dim bytSuppressAutomaticRebootOnA1007 As Byte, bytProbeRetriesCOValue As Byte
@@ -288,6 +289,7 @@ Class delta601170
         strSQL = "SELECT * FROM SIPTranslators INNER JOIN Devices ON SIPTranslators.device_id = Devices.device_id" & _
         " WHERE Devices.device_type = 1096"
         'create the recordset for the SIP Translator devices
+        rsSIPTran.Close()
         rsSIPTran = dbTgt.OpenRecordset(strSQL)
         
         ' This single Edit collects every CPInformation spare-field change below. They are all
@@ -375,7 +377,16 @@ error_handler:
     ' True from HandleException retries the failing statement. Otherwise pending CPInformation
     ' changes are not written by this step.
     If HandleException(strHandleException) Then Resume
-    Resume safe_exit
+    Resume error_cleanup
+
+error_cleanup:
+    On Error Resume Next
+    If Not rsCP Is Nothing Then rsCP.Close()
+    If Not rs Is Nothing Then rs.Close()
+    If Not rsSIPTran Is Nothing Then rsSIPTran.Close()
+    If Not rsNT Is Nothing Then rsNT.Close()
+    If Not rsCP9786 Is Nothing Then rsCP9786.Close()
+    Exit Sub
         
     End Sub
     
