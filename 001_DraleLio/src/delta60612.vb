@@ -7,7 +7,7 @@ Imports Microsoft.Office.Interop.Access.Dao
 Friend Class delta60612
 
     Public Function NumOperations() As Short
-        NumOperations = 1
+        NumOperations = 5
     End Function
 
     Public Function PertainsToVersion() As String
