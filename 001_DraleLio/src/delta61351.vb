@@ -64,7 +64,7 @@ Friend Class delta61351
                     rst3 = dbTgt.OpenRecordset(dbSQL3)
                     If rst3.EOF Then
                         'delete from DHCPServerOptions modGlobal.m_dbTarget as well
-                        dbSQL5 = "DELETE option_definition_id FROM DHCPServerOptions WHERE option_definition_id = " & intOption
+                        dbSQL5 = "DELETE option_definition_id FROM DHCPServerOptions WHERE option_definition_id = " & intOption & " AND ip_address_range_id = " & intRange
                         m_dbTarget.Execute(dbSQL5)
                     End If
                     rst3.Close()
@@ -74,7 +74,7 @@ Friend Class delta61351
                     rst4 = dbTgt.OpenRecordset(dbSQL3)
                     If rst4.EOF Then
                         'delete from DHCPServerOptions modGlobal.m_dbTarget as well
-                        dbSQL5 = "DELETE option_definition_id FROM DHCPServerOptions WHERE option_definition_id = " & intOption
+                        dbSQL5 = "DELETE option_definition_id FROM DHCPServerOptions WHERE option_definition_id = " & intOption & " AND static_ip_address_id = " & intStatic
                         m_dbTarget.Execute(dbSQL5)
                     End If
                     rst4.Close()
@@ -87,11 +87,10 @@ Friend Class delta61351
 
 
         'Axx 2952
-        dbSQL4 = "SELECT username_6_0_plus FROM PasswordsSystem WHERE username_6_0_plus NOT LIKE 'admin' AND username_6_0_plus NOT LIKE 'support' AND username_6_0_plus NOT IN (SELECT login FROM Users)"
+        dbSQL4 = "SELECT DISTINCT username_6_0_plus FROM PasswordsSystem WHERE username_6_0_plus NOT LIKE 'admin' AND username_6_0_plus NOT LIKE 'support' AND username_6_0_plus NOT IN (SELECT login FROM Users)"
         ' These are logins in PasswordsSystem with no Users row, except admin and support.
         dbRs = dbTgt.OpenRecordset(dbSQL4)
         Do While Not dbRs.EOF
-            dbRs.Edit()
             strLogin = dbRs.Fields("username_6_0_plus").Value
             ' Folder and menu access rows are deleted first because their subquery finds password
             ' ids through PasswordsSystem. Deleting the PasswordsSystem row first would leave them
@@ -110,14 +109,13 @@ Friend Class delta61351
         frController.IncrementProgress()
 
         ' For each username, only the highest password_id is kept. Example: rows 4, 7 and 9 for
-        ' one login list 4 and 7, and 9 stays.
-        dbSQL4 = "SELECT username_6_0_plus FROM PasswordsSystem WHERE password_id NOT IN (SELECT max(password_id) FROM PasswordsSystem GROUP BY username_6_0_plus)"
+        ' one login remove 4 and 7, and 9 stays.
+        dbSQL4 = "SELECT DISTINCT username_6_0_plus FROM PasswordsSystem WHERE password_id NOT IN (SELECT max(password_id) FROM PasswordsSystem GROUP BY username_6_0_plus)"
         dbRs = dbTgt.OpenRecordset(dbSQL4)
         Do While Not dbRs.EOF
-            dbRs.Edit()
             strLogin = dbRs.Fields("username_6_0_plus").Value
-            ' The max filter is repeated so the kept row's access entries survive. A login listed
-            ' twice just finds nothing the second time.
+            ' The max filter is repeated so the kept row's access entries survive. Each login is
+            ' listed once.
             dbSQL = "DELETE FROM PasswordsSystemFolderAccess WHERE password_id IN (SELECT password_id FROM PasswordsSystem WHERE password_id NOT IN (SELECT max(password_id) FROM PasswordsSystem GROUP BY username_6_0_plus) AND username_6_0_plus LIKE pLogin)"
             ExecuteForLogin(dbTgt, dbSQL, strLogin)
             dbSQL2 = "DELETE FROM PasswordsSystemMenuAccess WHERE password_id IN (SELECT password_id FROM PasswordsSystem WHERE password_id NOT IN (SELECT max(password_id) FROM PasswordsSystem GROUP BY username_6_0_plus) AND username_6_0_plus LIKE pLogin)"
