@@ -37,7 +37,7 @@ Friend Class delta63776
         Dim lngDevType As Integer
         Dim lngDevID As Integer
         Dim dbSQL As String
-        Dim dbRs As Recordset
+        Dim dbRs As Recordset = Nothing
 
         ' The change applies only when Range63776 is 1. Progress is counted either way.
         If Range63776 = 1 Then
@@ -59,11 +59,16 @@ Friend Class delta63776
                 dbRs.MoveNext()
             Loop
             dbRs.Close()
+            dbRs = Nothing
         End If
 
         frController.IncrementProgress()
 
 Proc_Exit:
+        If Not dbRs Is Nothing Then
+            dbRs.Close()
+            dbRs = Nothing
+        End If
         Exit Sub
 
 Proc_Err:
