@@ -110,7 +110,8 @@ Err_Renamed:
                 If (Not nodCurr Is Nothing) Then
                     bDown = (nodCurr.Name = nodDrag.Name)
                 Else
-                    bDown = False
+                    nodCurr = m_colSelected.Item(1)
+                    bDown = (nodCurr.Name = nodDrag.Name)
                 End If
                 ' Shift-clicking the last selected item again leaves the selection unchanged.
                 If bDown Then Exit Sub
@@ -181,7 +182,7 @@ Err_Renamed:
         Else
             ' Nodes are matched by Name, the same key the selection collection uses. Two Nothing
             ' nodes count as the same.
-            IsSameNode = (nod1.Name = nod2.Name)
+            IsSameNode = (Not nod2 Is Nothing AndAlso nod1.Name = nod2.Name)
         End If
     End Function
 #End Region
