@@ -4,7 +4,7 @@ Partial Friend Class frConfigure
 
 #End Region
 
-	Private Declare Function ShellExecute Lib "shell32" Alias "ShellExecuteA" (ByVal hwnd As Long, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Long) As Long
+	Private Declare Function ShellExecute Lib "shell32" Alias "ShellExecuteA" (ByVal hwnd As IntPtr, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As IntPtr
 
 	Private Sub btnCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnCancel.Click
 
@@ -58,7 +58,7 @@ Partial Friend Class frConfigure
 
 	Private Sub btnHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnHelp.Click
 
-		ShellExecute(0, vbNullString, CONVERSION_HELP_FILE, vbNullString, vbNullString, 1) 'SW_SHOWNORMAL
+		ShellExecute(IntPtr.Zero, vbNullString, CONVERSION_HELP_FILE, vbNullString, vbNullString, 1) 'SW_SHOWNORMAL
 	End Sub
 
 
