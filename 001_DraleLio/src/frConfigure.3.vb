@@ -31,7 +31,7 @@ Partial Friend Class frConfigure
         End If
 
         'Calculate the tree's offsets for resizing
-        m_nTreeOffsetBetween = tvIT5K.Left - tvIT5K.Width
+        m_nTreeOffsetBetween = tvIT5K.Left - tvElderix.Width
         m_nTreeOffsetWidth = Me.Width - tvElderix.Width - tvIT5K.Width - m_nTreeOffsetBetween
         m_nTreeOffsetHeight = Me.Height - tvElderix.Height
 
@@ -418,6 +418,7 @@ Partial Friend Class frConfigure
                 ' UPGRADE_WARNING: Change of value may affect the state of loops or parameters used after control was returned to the caller. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
                 rsDevices.MoveNext()
             Loop
+            rsDevices.Close()
             ' UPGRADE_WARNING: Change of value may affect the state of loops or parameters used after control was returned to the caller. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
             rsBoards.MoveNext()
         Loop
