@@ -282,6 +282,7 @@ Partial Friend Class frConfigure
                 End While
                 ' Endpoints are removed first and the gateway last.
                 rsmgcp.Close()
+                rsmgcp = Nothing
                 SetNodeSelected(m_nodContext, 0)
                 RemoveDeviceFromIT5K(m_nodContext, "", "")
                 Call CleanupAfterDragDrop()
@@ -294,7 +295,9 @@ Partial Friend Class frConfigure
             End If
         End If
 
-L0: Exit Sub
+L0:     On Error Resume Next
+        If rsmgcp IsNot Nothing Then rsmgcp.Close()
+        Exit Sub
 
 ErrHandler: 
         ' When HandleException returns True the failing statement is retried; otherwise the
