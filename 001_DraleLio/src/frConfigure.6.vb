@@ -207,6 +207,11 @@ Partial Friend Class frConfigure
                                         ' fit ends the transfer. It and all later children stay on
                                         ' the Elderix card.
                                         Exit Do 'Only transfer what will fit
+                                    ElseIf port > maxChildrenPerPort Then
+                                        ' The port does not exist on any board of this type, so
+                                        ' this child stays on the Elderix card.
+                                        bAnyDevicesTransferred = True
+                                        oChildNode = oChildNode.NextNode
                                     Else
                                         intPortOffset = intPortOffset + maxPortsperboard
                                     End If
@@ -424,7 +429,7 @@ Partial Friend Class frConfigure
                             If m_bDraggingElderix Then
                                 If InStr(nodParentOfProcessed.Text, "Analog") Then
                                     If Not ConfirmAnalogConversion(selNode.Text) Then
-                                        Exit Sub
+                                        Exit Do
                                     End If
                                 End If
 
