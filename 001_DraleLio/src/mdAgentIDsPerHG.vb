@@ -19,7 +19,7 @@ Class mdAgentIDsPerHG
     Public Function Update() As String
         ' When the target version fails this check, the field is left untouched and nothing is
         ' reported.
-        If m_majorTgtVersion >= 3 And m_minorTgtVersion >= 1 Then
+        If m_majorTgtVersion > 3 Or (m_majorTgtVersion = 3 And m_minorTgtVersion >= 1) Then
             If MetaDatabase.m_rs.Fields("agent_ids_per_hunt_group").Value <= m_nMax Then
                 MetaDatabase.m_rs.Fields("agent_ids_per_hunt_group").Value = m_nMax
                 Update = ""
