@@ -755,6 +755,7 @@ Module modGlobal
         rstNodes = m_dbSource.OpenRecordset(strSQL)
         m_nLocalNodeNumber = CShort(rstNodes.Fields("node_number").Value)
         rstNodes.Close()
+        rstDevices.Close()
         Return
     End Sub
 
@@ -1041,14 +1042,14 @@ Module modGlobal
             strType = 127
         ElseIf TypeIs(strText, "MFC") Then
             strType = 128
-        ElseIf TypeIs(strText, "T1") Then
-            strType = 1043
-        ElseIf TypeIs(strText, "E1") Then
-            strType = 1044
         ElseIf TypeIs(strText, "T1/PRI") Then
             strType = 1045
         ElseIf TypeIs(strText, "E1/PRI") Then
             strType = 1046
+        ElseIf TypeIs(strText, "T1") Then
+            strType = 1043
+        ElseIf TypeIs(strText, "E1") Then
+            strType = 1044
         ElseIf TypeIs(strText, "System Serial") Then
             strType = 136
         ElseIf TypeIs(strText, "Page Port") Then
@@ -1281,6 +1282,7 @@ Module modGlobal
         ' Update(1, False) is a regular update without forcing over other changes, and the same
         ' call is used throughout this module.
         rstBoards.Update(1, False)
+        rstBoards.Close()
         Return
     End Sub
 
@@ -1326,6 +1328,7 @@ Module modGlobal
         If rstBoards.EOF Then
             '#572- From Elderix all Modules will carry over except for the Universal Page.
             HandleNonFatalError("InsertIPBoard: Expected IP Module in slot " & nSlotNumber & " not found in Boards table")
+            rstBoards.Close()
             Return
         End If
 
@@ -1350,6 +1353,7 @@ Module modGlobal
 
         ' Slot 7 gets ARG_VOICE_CHANNELS_PER_AUDIO16 (255) channels and any other slot gets 100.
         ' Channels are numbered from 1 in the "order" field.
+        rstBoards.Close()
         rstBoards = m_dbTarget.OpenRecordset("IPVoiceChannels")
         While (nEndpoint <= nMaxEndpointsPerBoard)
             rstBoards.AddNew()
@@ -1645,6 +1649,7 @@ ErrorHandler:
             End If
         Loop
         rstTgt.Close()
+        rstTgt = Nothing
         rstSrc.Close()
 ExitHandler:
         Exit Sub
@@ -1653,6 +1658,8 @@ ErrorHandler:
         If HandleException("TransferTableData") Then
             Resume
         End If
+        If Not rstTgt Is Nothing Then rstTgt.Close()
+        If Not rstSrc Is Nothing Then rstSrc.Close()
         Resume ExitHandler
     End Sub
 
