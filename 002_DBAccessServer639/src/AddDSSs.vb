@@ -6,15 +6,17 @@
                    ByRef lngDeviceID As Integer)
         ' One row per device; only device_id is set.
         With dbDatabase.OpenRecordset("DSSsACP", Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenTable, Microsoft.Office.Interop.Access.Dao.RecordsetOptionEnum.dbAppendOnly)
-            'add record
-            .AddNew()
-            With .Fields
-                .Item("device_id").Value = lngDeviceID
-            End With
-            .Update()
-
-            'done
-            .Close()
+            Try
+                'add record
+                .AddNew()
+                With .Fields
+                    .Item("device_id").Value = lngDeviceID
+                End With
+                .Update()
+            Finally
+                'done
+                .Close()
+            End Try
         End With
     End Sub
 End Class
