@@ -509,7 +509,7 @@ L_Start:
       str1stField = ""
       Select Case intDimension
          Case 1
-            Dim intKeyArr(1) As Integer
+            Dim intKeyArr(0) As Integer
             varKey2nd = Int(arrKeys(intRow))
             intKeyArr(0) = varKey2nd
             Del_GenericTable(dbDatabase, strTable, intKeyArr)
@@ -609,7 +609,7 @@ L_Start:
       str1stField = ""
       Select Case intDimension
          Case 1
-            Dim intKeyArr(1) As Integer
+            Dim intKeyArr(0) As Integer
             varKey2nd = Int(arrKeys(intRow))
             intKeyArr(0) = varKey2nd
             Del_GenericTable(dbDatabase, strTable, intKeyArr)
@@ -685,46 +685,49 @@ Public Sub RenumberOrdered_GenericTable(ByRef dbDatabase As Dao.Database, ByRef 
 
    rsRecordset = dbDatabase.OpenRecordset(strTable)
 
-   If Not rsRecordset.EOF Then
-      ' Only the first record's key is checked for null; if it is null, nothing is renumbered.
-      If Not IsDBNull(rsRecordset.Fields.Item(strKey).Value) Then
-      blnKey = Not IsNothing(strKey)
-      ' Numbers are first written as -1, -2, ... and negated in a second pass. While existing
-      ' order values are positive, no temporary value can equal one of them, which a unique index
-      ' on the order column would reject mid-run. Three records become -1, -2, -3 and then 1, 2,
-      ' 3.
-      lngOrder = -1
-      If blnKey Then
-         varKey = rsRecordset.Fields.Item(strKey).Value
-      End If
-      Do Until rsRecordset.EOF
-         ' When the key changes, numbering restarts at -1. Records sharing a key must come one
-         ' after another in the order the recordset returns them. Key values 7, 7, 9 end as 1, 2,
-         ' 1, while 7, 9, 7 end as 1, 1, 1.
-         If blnKey And rsRecordset.Fields.Item(strKey).Value <> varKey Then
-            lngOrder = -1
+   Try
+      If Not rsRecordset.EOF Then
+         blnKey = Not String.IsNullOrEmpty(strKey)
+         ' Only the first record's key is checked for null; if it is null, nothing is renumbered.
+         If Not blnKey OrElse Not IsDBNull(rsRecordset.Fields.Item(strKey).Value) Then
+         ' Numbers are first written as -1, -2, ... and negated in a second pass. While existing
+         ' order values are positive, no temporary value can equal one of them, which a unique index
+         ' on the order column would reject mid-run. Three records become -1, -2, -3 and then 1, 2,
+         ' 3.
+         lngOrder = -1
+         If blnKey Then
             varKey = rsRecordset.Fields.Item(strKey).Value
          End If
-         rsRecordset.Edit()
-         rsRecordset.Fields.Item(strOrder).Value = lngOrder
-         lngOrder = lngOrder - 1
-         rsRecordset.Update(Dao.UpdateTypeEnum.dbUpdateRegular, False)
-         rsRecordset.MoveNext()
-      Loop
-      rsRecordset.MoveFirst()
-      ' ----------------------
-      ' revert all order values
-      ' ----------------------
-      Do Until rsRecordset.EOF
-         rsRecordset.Edit()
-         rsRecordset.Fields.Item(strOrder).Value = -rsRecordset.Fields.Item(strOrder).Value
-         rsRecordset.Update(Dao.UpdateTypeEnum.dbUpdateRegular, False)
-         rsRecordset.MoveNext()
-      Loop
+         Do Until rsRecordset.EOF
+            ' When the key changes, numbering restarts at -1. Records sharing a key must come one
+            ' after another in the order the recordset returns them. Key values 7, 7, 9 end as 1, 2,
+            ' 1, while 7, 9, 7 end as 1, 1, 1.
+            If blnKey AndAlso rsRecordset.Fields.Item(strKey).Value <> varKey Then
+               lngOrder = -1
+               varKey = rsRecordset.Fields.Item(strKey).Value
+            End If
+            rsRecordset.Edit()
+            rsRecordset.Fields.Item(strOrder).Value = lngOrder
+            lngOrder = lngOrder - 1
+            rsRecordset.Update(Dao.UpdateTypeEnum.dbUpdateRegular, False)
+            rsRecordset.MoveNext()
+         Loop
+         rsRecordset.MoveFirst()
+         ' ----------------------
+         ' revert all order values
+         ' ----------------------
+         Do Until rsRecordset.EOF
+            rsRecordset.Edit()
+            rsRecordset.Fields.Item(strOrder).Value = -rsRecordset.Fields.Item(strOrder).Value
+            rsRecordset.Update(Dao.UpdateTypeEnum.dbUpdateRegular, False)
+            rsRecordset.MoveNext()
+         Loop
+         End If
       End If
-   End If
 
-   rsRecordset.Close()
+   Finally
+      rsRecordset.Close()
+   End Try
 End Sub
 
 End Module
