@@ -4,8 +4,11 @@ Friend Class AddGenericTable
                    ByRef varFirstKey As Object, _
                    Optional ByRef varSecondKey As Object = Nothing, _
                    Optional ByRef varThirdKey As Object = Nothing)
+        Dim rstTable As Microsoft.Office.Interop.Access.Dao.Recordset = Nothing
+        Dim lngErr As Integer
         On Error GoTo ErrorSection
-        With dbDatabase.OpenRecordset(strTable, Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenTable, Microsoft.Office.Interop.Access.Dao.RecordsetOptionEnum.dbAppendOnly)
+        rstTable = dbDatabase.OpenRecordset(strTable, Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenTable, Microsoft.Office.Interop.Access.Dao.RecordsetOptionEnum.dbAppendOnly)
+        With rstTable
             'add record
             .AddNew()
             With .Fields
@@ -31,7 +34,9 @@ ErrorSection:
         ' raised again with only its number.
         If Err.Number = 91 Then Resume Next
 
-        Err.Raise(Err.Number)
+        lngErr = Err.Number
+        If Not rstTable Is Nothing Then rstTable.Close()
+        Err.Raise(lngErr)
     End Sub
 
     Public Sub AddOrdered(ByRef dbDatabase As Microsoft.Office.Interop.Access.Dao.Database, ByRef strTable As String, ByRef intPosition As Integer, ByRef arrValues As Object, Optional ByRef varKey As Object = Nothing)
@@ -90,7 +95,7 @@ ErrorSection:
             If boolMultiKey = True Then
                 Call Add(dbDatabase, strTable, varKey, lngIndex - intMin + intPosition, arrValues(lngIndex))
             Else
-                Call Add(dbDatabase, strTable, lngIndex - intMin + 1 + intPosition, arrValues(lngIndex))
+                Call Add(dbDatabase, strTable, lngIndex - intMin + intPosition, arrValues(lngIndex))
             End If
         Next
     End Sub
@@ -141,7 +146,7 @@ ErrorSection:
             If boolMultiKey = True Then
                 Call Add(dbDatabase, strTable, varKey, lngIndex - intMin + intPosition, arrValues(lngIndex))
             Else
-                Call Add(dbDatabase, strTable, lngIndex - intMin + 1 + intPosition, arrValues(lngIndex))
+                Call Add(dbDatabase, strTable, lngIndex - intMin + intPosition, arrValues(lngIndex))
             End If
         Next
     End Sub
