@@ -25,7 +25,8 @@ Class AddTrunks
         rsGeneric = Nothing
 
         'Set up variables to avoid a trunk group query for each trunk added
-        m_intBoard = 0
+        m_intBoard = -1
+        m_intPort = -1
         m_lngNodeTrunkGroup = 0
     End Sub
 
@@ -105,6 +106,9 @@ Class AddTrunks
             End With
 
         End If
+
+        rsTable.Close()
+        rsFlat.Close()
 
     End Sub
 
