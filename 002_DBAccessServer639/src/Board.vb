@@ -271,6 +271,7 @@ Private Sub MoveClockRefLink(ByRef dbDatabase As Access.Dao.Database, ByRef nBoa
             rs1.MoveNext()
          Loop
       End If
+      rs1.Close()
    Else
       strSQLFinal = strSQL & "WHERE [reference_clock_list_type] = "
       strSQLFinal = strSQLFinal & CStr(nCurrentType)
@@ -309,6 +310,8 @@ Private Sub MoveClockRefLink(ByRef dbDatabase As Access.Dao.Database, ByRef nBoa
          End If
          rs2.MoveNext()
       Loop
+      rs1.Close()
+      rs2.Close()
    End If
 End Sub
 End Class
