@@ -36,9 +36,9 @@ Module ChangeExtension
                         ' into "0:12:A3", and ends up as "A1:21:00:00:12:A3".
                         tempMACAddress = "" & arrNewExtensions(nCounter)
                         tempMACAddress = Replace(tempMACAddress, "0", "A")
-                        ' The loop ends only when the length is exactly five, so the new extension
-                        ' must have at most five characters.
-                        Do Until Len(tempMACAddress) = 5
+                        ' The loop pads to five characters; of a longer extension only the first five
+                        ' go into the address.
+                        Do While Len(tempMACAddress) < 5
                             tempMACAddress = "0" + tempMACAddress
                         Loop
                         tempMACAddress = Mid(tempMACAddress, 1, 1) + ":" + Mid(tempMACAddress, 2, 2) + ":" + Mid(tempMACAddress, 4, 2)
@@ -94,6 +94,7 @@ Module ChangeExtension
         Next nCounter
 
         rstLocalMailboxes.Close()
+        rstQuerySIPMailboxesAssoc.Close()
     End Sub
 
     'Changes the name and node id of a device and mailbox
