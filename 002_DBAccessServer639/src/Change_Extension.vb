@@ -66,6 +66,7 @@ VBHandler:
         Call rsDevice.Update(UpdateTypeEnum.dbUpdateRegular, False)
         objDeviceComm = Nothing
         objActionMsgGeneric = Nothing
+        Call rsDevice.Close()
         rsDevice = Nothing
     End Sub
     ''' <summary>
@@ -110,6 +111,8 @@ VBHandler:
 
             rsDevice.Update(UpdateTypeEnum.dbUpdateRegular, False)
 
+            rsSipDev.Close()
+            rsDevice.Close()
             rsSipDev = Nothing
             rsDevice = Nothing
 
