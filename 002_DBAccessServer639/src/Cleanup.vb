@@ -25,7 +25,7 @@ Friend Module Cleanup
     ''' changes. arrIDs must be a one-dimensional array.
     ''' </summary>
     Public Sub CleanDatabase(ByRef dbDatabase As Dao.Database, ByRef arrIDs As Object, ByRef intObjType As Short)
-        Dim rstCleanUp As Dao.Recordset = dbDatabase.OpenRecordset(strCleanUpDevices, Dao.RecordsetTypeEnum.dbOpenDynaset)
+        Dim rstCleanUp As Dao.Recordset = Nothing
         Select Case intObjType
             Case 1
                 rstCleanUp = dbDatabase.OpenRecordset(strCleanUpDevices, Dao.RecordsetTypeEnum.dbOpenDynaset)
@@ -169,9 +169,9 @@ Friend Module Cleanup
                                                 Err.Raise(vbObjectError + 1, "DBAccessServer.Cleanup", "Invalid operation")
                                                 Exit Sub
                                             Else
-                                                'If device is found in more than one forwarding path
-                                                'the following code executes only for the first one
-                                                intDevNum = CShort(.Fields("forwarding_path_id").Value)
+                                                'The path is taken from the row found by Seek,
+                                                'so the path being edited is the one reordered
+                                                intDevNum = CShort(rstTemp.Fields("forwarding_path_id").Value)
                                             End If
                                         End With
                                         rstVoid.Close()
@@ -393,7 +393,7 @@ Friend Module Cleanup
     ''' Types 29, 30 and 32 have no case here and raise error 1.
     ''' </summary>
     Public Sub SwapReferences(ByRef dbDatabase As Dao.Database, ByRef nOldID As Integer, ByRef nNewID As Integer, ByRef intObjType As Short)
-        Dim rstCleanup As Dao.Recordset = dbDatabase.OpenRecordset(strCleanUpDevices, Dao.RecordsetTypeEnum.dbOpenDynaset)
+        Dim rstCleanup As Dao.Recordset = Nothing
         Select Case intObjType
             Case 1
                 rstCleanup = dbDatabase.OpenRecordset(strCleanUpDevices, Dao.RecordsetTypeEnum.dbOpenDynaset)
