@@ -662,11 +662,14 @@ Module Common
         Else
             ' no exact version found, look up version before major release
             ' for backward compatibilility
-            Version = "HKEY_LOCAL_MACHINE\SOFTWARE\" & strVersionsPath & "\" & srcVersion
-            clsId = My.Computer.Registry.GetValue(Version, KEY_CLSID, Nothing)
+            Dim prevVersion As String = FindPreviousVersion(strVersionsPath, srcVersion)
+            If Not prevVersion Is Nothing Then
+                Version = "HKEY_LOCAL_MACHINE\SOFTWARE\" & strVersionsPath & "\" & prevVersion
+                clsId = My.Computer.Registry.GetValue(Version, KEY_CLSID, Nothing)
+            End If
             If Not clsId Is Nothing Then
                 dbPath = My.Computer.Registry.GetValue("HKEY_CLASSES_ROOT\" & KEY_64_BIT_OS & "CLSID\" & clsId, KEY_DATABASE_PATH, Nothing)
-                If (GetDatabasePath(dbDatabase, srcVersion)) = Nothing Then
+                If dbPath = Nothing Then
                     dbPath = My.Computer.Registry.GetValue("HKEY_CLASSES_ROOT\CLSID\" & clsId, KEY_DATABASE_PATH, Nothing)
                 End If
             End If
@@ -675,6 +678,25 @@ Module Common
         ' Nothing means no CLSID or database path was registered for this version; the caller
         ' tests for it.
         Return dbPath
+    End Function
+
+    ' Returns the name of the highest registered version below srcVersion, or Nothing.
+    Private Function FindPreviousVersion(ByVal strVersionsPath As String, ByVal srcVersion As String) As String
+        Dim target As System.Version = Nothing
+        Dim best As System.Version = Nothing
+        Dim bestName As String = Nothing
+        If Not System.Version.TryParse(srcVersion, target) Then Return Nothing
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\" & strVersionsPath)
+            If key Is Nothing Then Return Nothing
+            For Each name As String In key.GetSubKeyNames()
+                Dim candidate As System.Version = Nothing
+                If System.Version.TryParse(name, candidate) AndAlso candidate < target AndAlso (best Is Nothing OrElse candidate > best) Then
+                    best = candidate
+                    bestName = name
+                End If
+            Next
+        End Using
+        Return bestName
     End Function
 
     '*********************************************************************
