@@ -353,6 +353,7 @@ ErrorHandler:
             ' overflow.
             dialing_number_id = rs.Fields("feature_code_logical_number_id").Value
         Else
+            rs.Close()
             strSQL = "SELECT FeatureCodesStaticInformation.feature_code_logical_number_id " & _
                 "FROM FeatureCodesStaticInformation WHERE description_id = " & CODE_FILE_DELIVERY_NUMBER
 
@@ -363,6 +364,7 @@ ErrorHandler:
                 bSummaryError = True
             End If
         End If
+        rs.Close()
         rs = Nothing
 
         ' When the feature code has no row in FeatureCodes, the device lookup fails, and both
@@ -376,6 +378,7 @@ ErrorHandler:
             Else
                 bSummaryError = True
             End If
+            rs.Close()
         End If
 
         If bSummaryError Then
