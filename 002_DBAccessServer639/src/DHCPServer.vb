@@ -98,22 +98,25 @@ Err_:
 	''' </summary>
 	Public Sub Add(ByRef dbDatabase As Database, ByRef nDHCPOptionId As Integer, ByRef optionNumber As Byte, ByRef scope As Byte, ByRef scopeID As Integer)
 		Dim dao As Recordset = dbDatabase.OpenRecordset("DHCPServerOptions")
-		With dao
-			.AddNew()
-            .Fields("option_definition_id").Value = nDHCPOptionId
-            .Fields("option_id").Value = optionNumber
-            .Fields("option_scope").Value = scope
+		Try
+			With dao
+				.AddNew()
+	            .Fields("option_definition_id").Value = nDHCPOptionId
+	            .Fields("option_id").Value = optionNumber
+	            .Fields("option_scope").Value = scope
 
-            ' Scope 2 links the option to an address range and scope 3 to a static address; any
-            ' other scope leaves both links empty.
-            If scope = 2 Then
-                .Fields("ip_address_range_id").Value = scopeID
-            ElseIf scope = 3 Then
-                .Fields("static_ip_address_id").Value = scopeID
-            End If
-            .Update()
-		End With
-		dao.Close()
+	            ' Scope 2 links the option to an address range and scope 3 to a static address; any
+	            ' other scope leaves both links empty.
+	            If scope = 2 Then
+	                .Fields("ip_address_range_id").Value = scopeID
+	            ElseIf scope = 3 Then
+	                .Fields("static_ip_address_id").Value = scopeID
+	            End If
+	            .Update()
+			End With
+		Finally
+			dao.Close()
+		End Try
 	End Sub
 
 	Private Sub DefaultDHCPServerConfig(ByRef dbDatabase As Database, ByRef lFolderType As Integer, ByRef arrTaskData As Object)
@@ -134,24 +137,30 @@ Err_:
 		' Each table is emptied, then refilled from the same-named table in the default database.
 		For j = LBound(tables) To UBound(tables)
 			dao_tbl = dbDatabase.OpenRecordset(tables(j))
-			Do While dao_tbl.EOF = False
-				dao_tbl.Delete()
-				dao_tbl.MoveNext()
-			Loop
+			Try
+				Do While dao_tbl.EOF = False
+					dao_tbl.Delete()
+					dao_tbl.MoveNext()
+				Loop
 			
-			dao = m_dbDefault.OpenRecordset(tables(j))
-			Do While dao.EOF = False
-				dao_tbl.AddNew()
-				For i = 0 To dao_tbl.Fields.Count - 1
-					' Copies by column position, so both tables must have the same columns in the
-					' same order.
-					dao_tbl.Fields(i).Value = dao.Fields(i).Value
-				Next 
-				dao_tbl.Update()
-				dao.MoveNext()
-			Loop 
-			dao_tbl.Close()
-			dao.Close()
+				dao = m_dbDefault.OpenRecordset(tables(j))
+				Try
+					Do While dao.EOF = False
+						dao_tbl.AddNew()
+						For i = 0 To dao_tbl.Fields.Count - 1
+							' Copies by column position, so both tables must have the same columns in the
+							' same order.
+							dao_tbl.Fields(i).Value = dao.Fields(i).Value
+						Next 
+						dao_tbl.Update()
+						dao.MoveNext()
+					Loop 
+				Finally
+					dao.Close()
+				End Try
+			Finally
+				dao_tbl.Close()
+			End Try
 		Next 
 	End Sub
 End Class
