@@ -38,8 +38,8 @@ Friend Class FacilityGroup
 			Case Else
 				Err.Raise(-2147221503, "DBAccessServer.HuntGroup", "Invalid Task ID is specified!")
 		End Select
-CleanUp: 
 		DoTask = 0
+CleanUp: 
 		Exit Function
 DO_HANDLER: 
 		Call ErrorMessageBox()
