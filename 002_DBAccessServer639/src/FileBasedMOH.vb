@@ -43,8 +43,8 @@ Public Class FileBasedMOH
 			Case Else
 				Err.Raise(-2147221503, "DBAccessServer.FileBasedMOH", "Invalid Task ID is specified!")
 		End Select
-CleanUp: 
 		DoTask = 0
+CleanUp: 
 		Exit Function
 DO_HANDLER: 
 		Call ErrorMessageBox()
