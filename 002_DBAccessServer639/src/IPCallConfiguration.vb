@@ -31,7 +31,7 @@ ErrorHandler:
 		Dim versionNumber As Short
 		Dim iStartPos As Short
 		Dim iStoppPos As Short
-		Dim lDeviceID As Short
+		Dim lDeviceID As Integer
 		Dim sqlstring As String
 
 		Dim cfgpcma_table As New AddGenericTable
@@ -44,7 +44,7 @@ ErrorHandler:
 		' Only the low four bits of product count as the version, e.g. &H25 gives 5.
 		versionNumber = product And &HF
 
-		' arrTaskData(0) holds the device IDs; each must fit a Short, or the assignment raises an
+		' arrTaskData(0) holds the device IDs; each must fit an Integer, or the assignment raises an
 		' overflow error.
 		iStartPos = LBound(arrTaskData(0))
 		iStoppPos = UBound(arrTaskData(0))
