@@ -77,8 +77,11 @@ ErrorHandler:
 		
 		' Only the first record is read. An empty query result raises an error here, before any
 		' group is added.
-		lAutoExtensionID = rsListStation.Fields("device_id").Value
-		rsListStation.Close()
+		Try
+			lAutoExtensionID = rsListStation.Fields("device_id").Value
+		Finally
+			rsListStation.Close()
+		End Try
 		
 		ITEMS_BEGINNING = LBound(arrTaskData, 2)
 		ITEMS_END = UBound(arrTaskData, 2)
