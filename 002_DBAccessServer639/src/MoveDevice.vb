@@ -38,6 +38,7 @@ Dim rShift As Access.Recordset
             nDeviceType = .Fields("device_type").Value
 
         Else
+            .Close()
             Err.Raise(vbObjectError + 1, "DBAccessServer.RouteGroup", "Invalid operation")
             Exit Sub
         End If
@@ -91,6 +92,7 @@ Dim rShift As Access.Recordset
                 nCount = nCount + 1
             End While
         End If
+        .Close()
     End With
 End Sub
 
