@@ -97,8 +97,11 @@ DoTaskError:
 		' Only the first row of QueryNetworking is read. An empty result raises an error because
 		' there is no current record.
 		rsNetworking = dbDatabase.OpenRecordset("QueryNetworking", Dao.RecordsetTypeEnum.dbOpenForwardOnly)
-		nOldestSystemVersion = rsNetworking.Fields("oldest_system_version").Value
-		rsNetworking.Close()
+		Try
+			nOldestSystemVersion = rsNetworking.Fields("oldest_system_version").Value
+		Finally
+			rsNetworking.Close()
+		End Try
 
 		' And binds tighter than Or, so this reads as 1 to 12 or 15 to 16. For example, 16 gives 2
 		' and 14 gives 0. A value below 1 matches neither branch, so 0 is written.
