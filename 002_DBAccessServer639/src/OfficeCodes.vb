@@ -71,17 +71,21 @@ ErrorHandler:
         ' array gives -1 and adds no rows.
         nOfficeCodesCount = UBound(arrOfficeCodes)
         rsCurrent = dbCurrent.OpenRecordset(sTableName)
-        For nRecordCtr = 0 To nOfficeCodesCount
-            With rsCurrent
-                .AddNew()
-                ' Fields are set by position, so the table's first three columns must be user
-                ' group, extended area code and office code, in that order.
-                .Fields(0).Value = nUserGroup
-                .Fields(1).Value = nExtendedAreaCode
-                .Fields(2).Value = arrOfficeCodes(nRecordCtr)
-                .Update()
-            End With
-        Next
+        Try
+            For nRecordCtr = 0 To nOfficeCodesCount
+                With rsCurrent
+                    .AddNew()
+                    ' Fields are set by position, so the table's first three columns must be user
+                    ' group, extended area code and office code, in that order.
+                    .Fields(0).Value = nUserGroup
+                    .Fields(1).Value = nExtendedAreaCode
+                    .Fields(2).Value = arrOfficeCodes(nRecordCtr)
+                    .Update()
+                End With
+            Next
+        Finally
+            rsCurrent.Close()
+        End Try
     End Sub
 
     Public Sub Restrict_OfficeCodes(ByRef dbCurrent As Database, ByVal lFolderType As Integer, _
@@ -90,6 +94,7 @@ ErrorHandler:
 
         Dim nCounter, nOfficeCodesCount As Short
         nOfficeCodesCount = UBound(arrOfficeCodes)
+        If nOfficeCodesCount < 0 Then Exit Sub
 
         Dim sCurrQuery As String
         ' User group and area code are Short values, so concatenating them yields plain numbers,
@@ -111,14 +116,17 @@ ErrorHandler:
         sCurrQuery = sCurrQuery & ")))"
 
         Dim qdfCurrent As QueryDef
-        ' The query is saved under a fixed name and is removed only after Execute returns without
-        ' error.
+        ' The query is saved under a fixed name and is removed after Execute, whether or not it
+        ' raised an error.
         qdfCurrent = dbCurrent.CreateQueryDef("DeleteOfficeCodes", sCurrQuery)
-        For nCounter = 0 To nOfficeCodesCount
-            qdfCurrent.Parameters("pOfficeCode" & nCounter).Value = arrOfficeCodes(nCounter)
-        Next
-        qdfCurrent.Execute()
-        dbCurrent.QueryDefs.Delete(qdfCurrent.Name)
+        Try
+            For nCounter = 0 To nOfficeCodesCount
+                qdfCurrent.Parameters("pOfficeCode" & nCounter).Value = arrOfficeCodes(nCounter)
+            Next
+            qdfCurrent.Execute()
+        Finally
+            dbCurrent.QueryDefs.Delete(qdfCurrent.Name)
+        End Try
     End Sub
 
 End Class
