@@ -111,6 +111,7 @@ DoTaskError:
                 ' Each row is committed on its own, so rows written before a later row fails are
                 ' not undone here.
                 .Update(UpdateTypeEnum.dbUpdateRegular, False)
+                .Close()
             End With
         Next lFirstLoop
         rtSIPVMApps = Nothing
