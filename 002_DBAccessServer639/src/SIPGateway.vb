@@ -56,8 +56,8 @@ DoTaskError:
     Private Sub Add_SIPGateways(ByRef dbDatabase As Microsoft.Office.Interop.Access.Dao.Database, ByRef lFolderType As Integer, ByRef arrTaskData As Object)
         Dim lFirstFldLoop, lFirstFldLBound, lFirstFldUBound As Short
         Dim addGeneric As DBAccessServer_6_3_9.AddGenericTable
-        ' Declared Short, so a device id above 32767 raises an overflow partway through the list.
-        Dim lDeviceID As Short
+        ' Declared Integer to match the device id type used by other classes.
+        Dim lDeviceID As Integer
         addGeneric = New DBAccessServer_6_3_9.AddGenericTable()
 
         ' arrTaskData(0) must be a one-dimensional array of existing device ids. Only SIPGateways
