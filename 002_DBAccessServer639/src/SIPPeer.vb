@@ -86,32 +86,35 @@ ErrHandler:
             ' Every peer joins the network group in the first record of this query. If the query
             ' returns no record, reading the field raises an error before the row is updated.
             rsRecordset = dbDatabase.OpenRecordset("QueryDefaultNetworkGroup", RecordsetTypeEnum.dbOpenForwardOnly)
+            Try
 
-            sQueryString = "UPDATE SIPTranslators SET network_group_device_id = " & rsRecordset.Fields("device_id").Value & " WHERE device_id = " & nDeviceId
-
-            Call dbDatabase.Execute(sQueryString)
-
-            ' Device types 1095, 1096 and 1276 each get extra settings. Other types keep only the
-            ' network group set above.
-            If nDeviceType = 1095 Then
-                sQueryString = "UPDATE SIPTranslators SET display_supported = 1 WHERE device_id = " & nDeviceId
+                sQueryString = "UPDATE SIPTranslators SET network_group_device_id = " & rsRecordset.Fields("device_id").Value & " WHERE device_id = " & nDeviceId
 
                 Call dbDatabase.Execute(sQueryString)
-            End If
 
-            If nDeviceType = 1096 Then
-                sQueryString = "UPDATE SIPTranslators SET message_waiting_indication_enabled = No WHERE device_id = " & nDeviceId
-                Call dbDatabase.Execute(sQueryString)
+                ' Device types 1095, 1096 and 1276 each get extra settings. Other types keep only the
+                ' network group set above.
+                If nDeviceType = 1095 Then
+                    sQueryString = "UPDATE SIPTranslators SET display_supported = 1 WHERE device_id = " & nDeviceId
+
+                    Call dbDatabase.Execute(sQueryString)
+                End If
+
+                If nDeviceType = 1096 Then
+                    sQueryString = "UPDATE SIPTranslators SET message_waiting_indication_enabled = No WHERE device_id = " & nDeviceId
+                    Call dbDatabase.Execute(sQueryString)
                 
-            End If
+                End If
 
-            If nDeviceType = 1276 Then
-                sQueryString = "UPDATE SIPTranslators SET static_binding = No, early_media_supported = Yes, keep_alive_ping_enabled = No, call_failure_threshold = 0, message_waiting_indication_enabled = No, enable_authentication = Yes, maximum_concurrent_calls = 1 WHERE device_id = " & nDeviceId
+                If nDeviceType = 1276 Then
+                    sQueryString = "UPDATE SIPTranslators SET static_binding = No, early_media_supported = Yes, keep_alive_ping_enabled = No, call_failure_threshold = 0, message_waiting_indication_enabled = No, enable_authentication = Yes, maximum_concurrent_calls = 1 WHERE device_id = " & nDeviceId
 
-                Call dbDatabase.Execute(sQueryString)
-            End If
+                    Call dbDatabase.Execute(sQueryString)
+                End If
 
-            rsRecordset.Close()
+            Finally
+                rsRecordset.Close()
+            End Try
 
         Next i
 
