@@ -732,167 +732,177 @@ DBAccessErr:
                 Dim rstKeysetId As Microsoft.Office.Interop.Access.Dao.Recordset
                 Dim rstDeviceId As Microsoft.Office.Interop.Access.Dao.Recordset
                 Dim strSQLStatement As String
+                Try
 
-                strSQLStatement = "SELECT * FROM Stations WHERE [device_id] = " & nKeysetId & ";"
-                rstStations = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
+                    strSQLStatement = "SELECT * FROM Stations WHERE [device_id] = " & nKeysetId & ";"
+                    rstStations = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
-                strSQLStatement = "SELECT * FROM Keysets WHERE [device_id] = " & nKeysetId & ";"
-                rstKeyset = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
+                    strSQLStatement = "SELECT * FROM Keysets WHERE [device_id] = " & nKeysetId & ";"
+                    rstKeyset = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
-                strSQLStatement = "SELECT * FROM Devices WHERE [device_id] = " & nKeysetId & ";"
-                rstDevice = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
+                    strSQLStatement = "SELECT * FROM Devices WHERE [device_id] = " & nKeysetId & ";"
+                    rstDevice = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
-                strSQLStatement = "SELECT * FROM Stations WHERE [device_id] = " & nPhantomId & ";"
-                rstKeysetId = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
+                    strSQLStatement = "SELECT * FROM Stations WHERE [device_id] = " & nPhantomId & ";"
+                    rstKeysetId = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
-                strSQLStatement = "SELECT * FROM Keysets WHERE [device_id] = " & nPhantomId & ";"
-                rstDeviceId = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
+                    strSQLStatement = "SELECT * FROM Keysets WHERE [device_id] = " & nPhantomId & ";"
+                    rstDeviceId = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
-                strSQLStatement = "SELECT * FROM Devices WHERE [device_id] = " & nPhantomId & ";"
-                rstNetwork = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
+                    strSQLStatement = "SELECT * FROM Devices WHERE [device_id] = " & nPhantomId & ";"
+                    rstNetwork = dbDatabase.OpenRecordset(strSQLStatement, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
-                ' All six records enter Edit mode before any swap, because SwapFields writes to
-                ' both sides of each pair. Despite their names, rstNetwork, rstKeysetId and
-                ' rstDeviceId hold the phantom's Devices, Stations and Keysets rows, and each is
-                ' paired below with the station's row from the same table. A missing row for
-                ' either id makes Edit raise, and the task stops.
-                rstNetwork.Edit()
-                rstKeysetId.Edit()
-                rstDeviceId.Edit()
-                rstDevice.Edit()
-                rstStations.Edit()
-                rstKeyset.Edit()
+                    ' All six records enter Edit mode before any swap, because SwapFields writes to
+                    ' both sides of each pair. Despite their names, rstNetwork, rstKeysetId and
+                    ' rstDeviceId hold the phantom's Devices, Stations and Keysets rows, and each is
+                    ' paired below with the station's row from the same table. A missing row for
+                    ' either id makes Edit raise, and the task stops.
+                    rstNetwork.Edit()
+                    rstKeysetId.Edit()
+                    rstDeviceId.Edit()
+                    rstDevice.Edit()
+                    rstStations.Edit()
+                    rstKeyset.Edit()
 
-                Call SwapFields(rstNetwork, rstDevice, "extension")
-                Call SwapFields(rstNetwork, rstDevice, "username")
-                Call SwapFields(rstNetwork, rstDevice, "description")
+                    Call SwapFields(rstNetwork, rstDevice, "extension")
+                    Call SwapFields(rstNetwork, rstDevice, "username")
+                    Call SwapFields(rstNetwork, rstDevice, "description")
 
-                Call SwapFields(rstKeysetId, rstStations, "language_type_id")
-                Call SwapFields(rstKeysetId, rstStations, "account_code_type_id")
-                Call SwapFields(rstKeysetId, rstStations, "standard_account_code_id")
-                Call SwapFields(rstKeysetId, rstStations, "redial_mode_type_id")
-                Call SwapFields(rstKeysetId, rstStations, "hunt_group_remove_type_id")
-                Call SwapFields(rstKeysetId, rstStations, "alternate_message_source_device_id")
-                Call SwapFields(rstKeysetId, rstStations, "attendant_device_id")
-                Call SwapFields(rstKeysetId, rstStations, "message_center_device_id")
-                Call SwapFields(rstKeysetId, rstStations, "agent_help_device_id")
-                Call SwapFields(rstKeysetId, rstStations, "voice_mail_device_id")
-                Call SwapFields(rstKeysetId, rstStations, "transfer_recall_destination_device_id")
-                Call SwapFields(rstKeysetId, rstStations, "record_a_call_application_id")
-                Call SwapFields(rstKeysetId, rstStations, "record_a_call_mailbox_id")
-                Call SwapFields(rstKeysetId, rstStations, "password")
-                Call SwapFields(rstKeysetId, rstStations, "forced_validated_flag")
-                Call SwapFields(rstKeysetId, rstStations, "system_forwarding_flag")
-                Call SwapFields(rstKeysetId, rstStations, "ring_ic_always_flag")
-                Call SwapFields(rstKeysetId, rstStations, "house_phone_flag")
-                Call SwapFields(rstKeysetId, rstStations, "attendant_flag")
-                Call SwapFields(rstKeysetId, rstStations, "immediate_ohva_transmit_flag")
-                Call SwapFields(rstKeysetId, rstStations, "ohva_receive_flag")
-                Call SwapFields(rstKeysetId, rstStations, "ohva_transmit_flag")
-                Call SwapFields(rstKeysetId, rstStations, "camp_on_to_ars_flag")
-                Call SwapFields(rstKeysetId, rstStations, "dnd_allowed_flag")
-                Call SwapFields(rstKeysetId, rstStations, "camp_on_indications_flag")
-                Call SwapFields(rstKeysetId, rstStations, "hunt_group_camp_on_flag")
-                Call SwapFields(rstKeysetId, rstStations, "standard_tone_frequency_flag")
-                Call SwapFields(rstKeysetId, rstStations, "different_alerting_cadences_flag")
-                Call SwapFields(rstKeysetId, rstStations, "different_ringback_cadences_flag")
-                Call SwapFields(rstKeysetId, rstStations, "rx_busy_instead_of_dnd_flag")
-                Call SwapFields(rstKeysetId, rstStations, "alternate_hold_timer_flag")
-                Call SwapFields(rstKeysetId, rstStations, "ddi_receive_busy_flag")
-                Call SwapFields(rstKeysetId, rstStations, "did_em_receive_busy_flag")
-                Call SwapFields(rstKeysetId, rstStations, "user_keyed_extension_flag")
-                Call SwapFields(rstKeysetId, rstStations, "user_keyed_mailbox_flag")
-                Call SwapFields(rstKeysetId, rstStations, "dnd_custom_message")
-                Call SwapFields(rstKeysetId, rstStations, "calling_party_number")
-                Call SwapFields(rstKeysetId, rstStations, "manual_forward_public_network_flag")
-                Call SwapFields(rstKeysetId, rstStations, "mailbox_node_id")
-                Call SwapFields(rstKeysetId, rstStations, "secondary_language_type_id")
-                Call SwapFields(rstKeysetId, rstStations, "afc_camped_on_to_this_dev_type_id")
-                Call SwapFields(rstKeysetId, rstStations, "afc_camped_on_to_this_dev_board_id")
-                Call SwapFields(rstKeysetId, rstStations, "afc_holding_for_this_dev_type_id")
-                Call SwapFields(rstKeysetId, rstStations, "afc_holding_for_this_dev_board_id")
-                Call SwapFields(rstKeysetId, rstStations, "afc_ringing_this_dev_type_id")
-                Call SwapFields(rstKeysetId, rstStations, "afc_ringing_this_dev_board_id")
-                Call SwapFields(rstKeysetId, rstStations, "emergency_device_id")
-                Call SwapFields(rstKeysetId, rstStations, "audio_diagnostics_enable_flag")
-                Call SwapFields(rstKeysetId, rstStations, "propagate_original_cid_on_xfr")                ' 7.0
-                Call SwapFields(rstKeysetId, rstStations, "calling_party_name")                           ' 7.0
-                Call SwapFields(rstKeysetId, rstStations, "afc_camped_on_to_this_dev_fbmoh_id")           ' 7.0
-                Call SwapFields(rstKeysetId, rstStations, "afc_holding_for_this_dev_fbmoh_id")              '7.0
-                Call SwapFields(rstKeysetId, rstStations, "afc_ringing_this_dev_fbmoh_id")                 ' 7.0
-                Call SwapFields(rstKeysetId, rstStations, "door_relay_control_flag")                       ' 7.0
-                Call SwapFields(rstKeysetId, rstStations, "remote_configuration_access_flag")              ' 7.0
-                Call SwapFields(rstKeysetId, rstStations, "generic_station_message_waiting")               ' 8.0
-                Call SwapFields(rstKeysetId, rstStations, "external_pbx_enable_flag")                    ' 9.0
-                Call SwapFields(rstKeysetId, rstStations, "user_main_extension_id")                       'Hot Desking
-                Call SwapFields(rstKeysetId, rstStations, "dnd_canned_message")   'Internal DND Message
+                    Call SwapFields(rstKeysetId, rstStations, "language_type_id")
+                    Call SwapFields(rstKeysetId, rstStations, "account_code_type_id")
+                    Call SwapFields(rstKeysetId, rstStations, "standard_account_code_id")
+                    Call SwapFields(rstKeysetId, rstStations, "redial_mode_type_id")
+                    Call SwapFields(rstKeysetId, rstStations, "hunt_group_remove_type_id")
+                    Call SwapFields(rstKeysetId, rstStations, "alternate_message_source_device_id")
+                    Call SwapFields(rstKeysetId, rstStations, "attendant_device_id")
+                    Call SwapFields(rstKeysetId, rstStations, "message_center_device_id")
+                    Call SwapFields(rstKeysetId, rstStations, "agent_help_device_id")
+                    Call SwapFields(rstKeysetId, rstStations, "voice_mail_device_id")
+                    Call SwapFields(rstKeysetId, rstStations, "transfer_recall_destination_device_id")
+                    Call SwapFields(rstKeysetId, rstStations, "record_a_call_application_id")
+                    Call SwapFields(rstKeysetId, rstStations, "record_a_call_mailbox_id")
+                    Call SwapFields(rstKeysetId, rstStations, "password")
+                    Call SwapFields(rstKeysetId, rstStations, "forced_validated_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "system_forwarding_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "ring_ic_always_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "house_phone_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "attendant_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "immediate_ohva_transmit_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "ohva_receive_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "ohva_transmit_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "camp_on_to_ars_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "dnd_allowed_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "camp_on_indications_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "hunt_group_camp_on_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "standard_tone_frequency_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "different_alerting_cadences_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "different_ringback_cadences_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "rx_busy_instead_of_dnd_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "alternate_hold_timer_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "ddi_receive_busy_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "did_em_receive_busy_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "user_keyed_extension_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "user_keyed_mailbox_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "dnd_custom_message")
+                    Call SwapFields(rstKeysetId, rstStations, "calling_party_number")
+                    Call SwapFields(rstKeysetId, rstStations, "manual_forward_public_network_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "mailbox_node_id")
+                    Call SwapFields(rstKeysetId, rstStations, "secondary_language_type_id")
+                    Call SwapFields(rstKeysetId, rstStations, "afc_camped_on_to_this_dev_type_id")
+                    Call SwapFields(rstKeysetId, rstStations, "afc_camped_on_to_this_dev_board_id")
+                    Call SwapFields(rstKeysetId, rstStations, "afc_holding_for_this_dev_type_id")
+                    Call SwapFields(rstKeysetId, rstStations, "afc_holding_for_this_dev_board_id")
+                    Call SwapFields(rstKeysetId, rstStations, "afc_ringing_this_dev_type_id")
+                    Call SwapFields(rstKeysetId, rstStations, "afc_ringing_this_dev_board_id")
+                    Call SwapFields(rstKeysetId, rstStations, "emergency_device_id")
+                    Call SwapFields(rstKeysetId, rstStations, "audio_diagnostics_enable_flag")
+                    Call SwapFields(rstKeysetId, rstStations, "propagate_original_cid_on_xfr")                ' 7.0
+                    Call SwapFields(rstKeysetId, rstStations, "calling_party_name")                           ' 7.0
+                    Call SwapFields(rstKeysetId, rstStations, "afc_camped_on_to_this_dev_fbmoh_id")           ' 7.0
+                    Call SwapFields(rstKeysetId, rstStations, "afc_holding_for_this_dev_fbmoh_id")              '7.0
+                    Call SwapFields(rstKeysetId, rstStations, "afc_ringing_this_dev_fbmoh_id")                 ' 7.0
+                    Call SwapFields(rstKeysetId, rstStations, "door_relay_control_flag")                       ' 7.0
+                    Call SwapFields(rstKeysetId, rstStations, "remote_configuration_access_flag")              ' 7.0
+                    Call SwapFields(rstKeysetId, rstStations, "generic_station_message_waiting")               ' 8.0
+                    Call SwapFields(rstKeysetId, rstStations, "external_pbx_enable_flag")                    ' 9.0
+                    Call SwapFields(rstKeysetId, rstStations, "user_main_extension_id")                       'Hot Desking
+                    Call SwapFields(rstKeysetId, rstStations, "dnd_canned_message")   'Internal DND Message
 
-                Call SwapFields(rstDeviceId, rstKeyset, "data_port_device_id")
-                Call SwapFields(rstDeviceId, rstKeyset, "keyset_key_map_id")
-                Call SwapFields(rstDeviceId, rstKeyset, "alternate_keyset_key_map_id")
-                Call SwapFields(rstDeviceId, rstKeyset, "dss_key_map_id")
-                Call SwapFields(rstDeviceId, rstKeyset, "attached_device_baud_rate_id")
-                Call SwapFields(rstDeviceId, rstKeyset, "auto_ic_answer_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "auto_co_answer_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "headset_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "handsfree_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "administrator_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "co_ic_reseize_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "alternate_key_map_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "outside_call_priority_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "headset_connect_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "alternate_transient_display_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "all_transient_displays_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "transient_call_indication_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "page_mode_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "expanded_co_call_info_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "dnd_override_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "send_alert_burst_to_keyset_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "show_record_a_call_display_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "transfer_to_connect_allowed_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "display_outside_party_name_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "background_music_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "information_display_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "menu_display_flag")
-                Call SwapFields(rstDeviceId, rstKeyset, "ring_tone")
+                    Call SwapFields(rstDeviceId, rstKeyset, "data_port_device_id")
+                    Call SwapFields(rstDeviceId, rstKeyset, "keyset_key_map_id")
+                    Call SwapFields(rstDeviceId, rstKeyset, "alternate_keyset_key_map_id")
+                    Call SwapFields(rstDeviceId, rstKeyset, "dss_key_map_id")
+                    Call SwapFields(rstDeviceId, rstKeyset, "attached_device_baud_rate_id")
+                    Call SwapFields(rstDeviceId, rstKeyset, "auto_ic_answer_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "auto_co_answer_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "headset_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "handsfree_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "administrator_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "co_ic_reseize_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "alternate_key_map_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "outside_call_priority_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "headset_connect_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "alternate_transient_display_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "all_transient_displays_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "transient_call_indication_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "page_mode_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "expanded_co_call_info_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "dnd_override_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "send_alert_burst_to_keyset_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "show_record_a_call_display_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "transfer_to_connect_allowed_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "display_outside_party_name_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "background_music_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "information_display_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "menu_display_flag")
+                    Call SwapFields(rstDeviceId, rstKeyset, "ring_tone")
 
-                Call SwapFields(rstDeviceId, rstKeyset, "major_version")
-                Call SwapFields(rstDeviceId, rstKeyset, "minor_version")
-                Call SwapFields(rstDeviceId, rstKeyset, "auxiliary_version")
+                    Call SwapFields(rstDeviceId, rstKeyset, "major_version")
+                    Call SwapFields(rstDeviceId, rstKeyset, "minor_version")
+                    Call SwapFields(rstDeviceId, rstKeyset, "auxiliary_version")
 
-                ' Support for station call data logs
-                Call SwapFields(rstDeviceId, rstKeyset, "call_data_logs_enabled")                       ' 8.0
-                Call SwapFields(rstDeviceId, rstKeyset, "allow_duplicate_call_data_entries")            ' 8.0
-                Call SwapFields(rstDeviceId, rstKeyset, "call_data_num_log_entries")
-                Call SwapFields(rstDeviceId, rstKeyset, "application_profile_id")
-                Call SwapFields(rstDeviceId, rstKeyset, "display_missed_calls_on_phone")
+                    ' Support for station call data logs
+                    Call SwapFields(rstDeviceId, rstKeyset, "call_data_logs_enabled")                       ' 8.0
+                    Call SwapFields(rstDeviceId, rstKeyset, "allow_duplicate_call_data_entries")            ' 8.0
+                    Call SwapFields(rstDeviceId, rstKeyset, "call_data_num_log_entries")
+                    Call SwapFields(rstDeviceId, rstKeyset, "application_profile_id")
+                    Call SwapFields(rstDeviceId, rstKeyset, "display_missed_calls_on_phone")
 
-                'The requested changes for Hot Desk Destination must be done after the swap
-                'since they modify values used above.
-                rstStations.Fields("hot_desk_destination_enable_flag").Value = True
-                rstKeysetId.Fields("hot_desk_user_enable_flag").Value = True
-                ' OutgoingDeviceID
-                rstKeysetId.Fields("outgoing_device_id").Value = rstStations.Fields("outgoing_device_id").Value
+                    'The requested changes for Hot Desk Destination must be done after the swap
+                    'since they modify values used above.
+                    rstStations.Fields("hot_desk_destination_enable_flag").Value = True
+                    rstKeysetId.Fields("hot_desk_user_enable_flag").Value = True
+                    ' OutgoingDeviceID
+                    rstKeysetId.Fields("outgoing_device_id").Value = rstStations.Fields("outgoing_device_id").Value
 
-                ' This runs after the swap, so rstNetwork now holds the station's old extension
-                ' and rstDevice holds the phantom's. Example: station 201 and phantom 301 give the
-                ' station row extension 301, description "HD Convert 201" and username "BASE 301".
-                rstDevice.Fields("description").Value = "HD Convert " & rstNetwork.Fields("extension").Value
-                rstDevice.Fields("username").Value = "BASE " & rstDevice.Fields("extension").Value
-                ' The six Updates write the swapped records back. A failure partway through leaves
-                ' the earlier tables already written.
-                rstNetwork.Update()
-                rstKeysetId.Update()
-                rstDeviceId.Update()
-                rstDevice.Update()
-                rstStations.Update()
-                rstKeyset.Update()
-                rstNetwork.Close()
-                rstKeysetId.Close()
-                rstDeviceId.Close()
-                rstDevice.Close()
-                rstStations.Close()
-                rstKeyset.Close()
+                    ' This runs after the swap, so rstNetwork now holds the station's old extension
+                    ' and rstDevice holds the phantom's. Example: station 201 and phantom 301 give the
+                    ' station row extension 301, description "HD Convert 201" and username "BASE 301".
+                    rstDevice.Fields("description").Value = "HD Convert " & rstNetwork.Fields("extension").Value
+                    rstDevice.Fields("username").Value = "BASE " & rstDevice.Fields("extension").Value
+                    ' The six Updates write the swapped records back. A failure partway through leaves
+                    ' the earlier tables already written.
+                    rstNetwork.Update()
+                    rstKeysetId.Update()
+                    rstDeviceId.Update()
+                    rstDevice.Update()
+                    rstStations.Update()
+                    rstKeyset.Update()
+                    rstNetwork.Close()
+                    rstKeysetId.Close()
+                    rstDeviceId.Close()
+                    rstDevice.Close()
+                    rstStations.Close()
+                    rstKeyset.Close()
+                Catch
+                    CloseRecordset(rstNetwork)
+                    CloseRecordset(rstKeysetId)
+                    CloseRecordset(rstDeviceId)
+                    CloseRecordset(rstDevice)
+                    CloseRecordset(rstStations)
+                    CloseRecordset(rstKeyset)
+                    Throw
+                End Try
 
                 'Swap Stations Forward info etc.
                 Call SwapReferences(dbDatabase, nKeysetId, nPhantomId, 1)
@@ -924,6 +934,14 @@ DBAccessErr:
         recordSet2.Fields(fieldName).Value = oldvalue
     End Sub
 
+    Private Sub CloseRecordset(ByVal rst As Microsoft.Office.Interop.Access.Dao.Recordset)
+        If rst Is Nothing Then Exit Sub
+        Try
+            rst.Close()
+        Catch
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Exchanges device_id between nID1 and nID2 for every row of strTable in three passes: nID1
     ''' rows are parked on nTempID, nID2 rows move to nID1, then the parked rows move to nID2.
@@ -937,6 +955,9 @@ DBAccessErr:
         Dim strLoop As String
         nTempID = 1
         Dim strSQL As String
+        rstSwap = dbDatabase.OpenRecordset("SELECT MAX(device_id) AS max_id FROM " & strTable & ";", Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenSnapshot)
+        If Not IsDBNull(rstSwap.Fields("max_id").Value) Then nTempID = rstSwap.Fields("max_id").Value + 1
+        rstSwap.Close()
         strSQL = "SELECT * FROM " & strTable & ";"
         rstSwap = dbDatabase.OpenRecordset(strSQL, Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenDynaset)
 
