@@ -27,9 +27,10 @@ Public Class SystemAccount
 				Err.Raise(-2147221503, "DBAccessServer.SystemAccount", "Invalid Task ID is specified!")
 		End Select
 		
-DoTask_Exit: 
 		'Make sure there is no error return to the calling routine
 		DoTask = 0
+		
+DoTask_Exit: 
 		Exit Function
 		
 DoTask_Err: 
