@@ -511,6 +511,7 @@ PROC_ERR:
         If Not rst.EOF Then
             nDestBoardType = rst.Fields("type_id").Value
         End If
+        rst.Close() : rst = Nothing
 
         nPortType = 591 '// T1
         bPri = False
