@@ -397,6 +397,7 @@ ErrHandler:
 
             End While
 
+            rs.Close()
             rs = Nothing
 
         Next i
