@@ -238,7 +238,7 @@ PROC_ERR:
 				lID = arrIDs(nOrder)
 				bEOF = False
 				'
-				Do While Not bEOF And Not .EOF
+				Do While Not bEOF
 					' FindFirst always searches from the start of the recordset, so each pass
 					' finds the next remaining row for this ID. The inner loop stops once no row
 					' matches.
