@@ -42,13 +42,17 @@ ubox_err:
         strSqlString = "SELECT * FROM PhysicalDevices WHERE device_id = " & lDeviceID
 
         rsPhysicalDevices = dbDatabase.OpenRecordset(strSqlString)
-        With rsPhysicalDevices
-            .Edit()
-            .Fields("Circuit").Value = nCircuit
-            .Fields("Port").Value = nPort
-            ' The slot number is stored in the board_id column.
-            .Fields("board_id").Value = nSlot
-            .Update()
-        End With
+        Try
+            With rsPhysicalDevices
+                .Edit()
+                .Fields("Circuit").Value = nCircuit
+                .Fields("Port").Value = nPort
+                ' The slot number is stored in the board_id column.
+                .Fields("board_id").Value = nSlot
+                .Update()
+            End With
+        Finally
+            rsPhysicalDevices.Close()
+        End Try
     End Sub
 End Class
