@@ -15,7 +15,7 @@ Class delta601170
     ' inside of this class.
     '-----------------------------------------------------------------------------
 
-        NumOperations = 7
+        NumOperations = 1
 
     End Function
     

@@ -1,12 +1,12 @@
 Imports Microsoft.Office.Interop.Access.Dao
 
 ''' <summary>
-''' Upgrade step for 6.2.3.50. It reports three progress units against a NumOperations of 1.
+''' Upgrade step for 6.2.3.50. It copies the default CPLogsSettings and StorageArchiveTool rows into the target.
 ''' </summary>
 Friend Class delta62350
 
     Public Function NumOperations() As Short
-        NumOperations = 1
+        NumOperations = 3
     End Function
 
     Public Function PertainsToVersion() As String

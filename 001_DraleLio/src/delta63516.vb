@@ -6,7 +6,7 @@ Imports Microsoft.Office.Interop.Access.Dao
 Friend Class delta63516
 
     Public Function NumOperations() As Short
-        NumOperations = 1
+        NumOperations = 2
     End Function
 
     Public Function PertainsToVersion() As String

@@ -6,7 +6,7 @@ Imports Microsoft.Office.Interop.Access.Dao
 Friend Class delta63750
 
     Public Function NumOperations() As Short
-        NumOperations = 1
+        NumOperations = 2
     End Function
 
     Public Function PertainsToVersion() As String
