@@ -24,8 +24,8 @@ Imports System.Runtime.InteropServices
 				Err.Raise(vbObjectError + 1, "DBAccessServer.HuntGroup", "Invalid Task ID is specified!")
 		End Select
 		
-NormalReturn: 
 		DoTask = 0
+NormalReturn: 
 		Exit Function
 		
 ErrorHandler: 

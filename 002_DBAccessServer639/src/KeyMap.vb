@@ -22,8 +22,8 @@ Imports System.Runtime.InteropServices
                 Err.Raise(vbObjectError + 1, "DBAccessServer.BriPort", "Invalid Task ID is specified!")
         End Select
 
-NormalReturn:
         DoTask = 0
+NormalReturn:
         Exit Function
 
 ErrorHandler:
