@@ -86,14 +86,17 @@ PROC_ERR:
             qdf.Parameters(0).Value = nClockListType
             rst = qdf.OpenRecordset(RecordsetTypeEnum.dbOpenForwardOnly)
         End If
-        If Not rst.EOF Then
-            ' The new port is ordered after the highest existing entry. For example, MaxOfOrder 3
-            ' gives Order 4. With no rows, nOrder stays 0 and Order is 1.
-            nOrder = (rst.Fields("MaxOfOrder").Value)
-        Else
-            nOrder = 0
-        End If
-        rst.Close()
+        Try
+            If Not rst.EOF Then
+                ' The new port is ordered after the highest existing entry. For example, MaxOfOrder 3
+                ' gives Order 4. With no rows, nOrder stays 0 and Order is 1.
+                nOrder = (rst.Fields("MaxOfOrder").Value)
+            Else
+                nOrder = 0
+            End If
+        Finally
+            rst.Close()
+        End Try
 
         strSql1 = "UPDATE PortsInfo SET PortsInfo.reference_clock_list_type = " & nClockListType
         strSql1 = strSql1 & " WHERE PortsInfo.board_id = " & nBoardID
