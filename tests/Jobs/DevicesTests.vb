@@ -177,6 +177,12 @@ Public Class DevicesTests
         Assert.Equal("Devices:9,311,321 TrunkGroups:9,311,321 COTrunkGroups:9,321 NodeTrunkGroups:311 SIPTranslators:321",
                      Holders(strDb, "device_id", "Devices", "TrunkGroups", "COTrunkGroups", "NodeTrunkGroups", "SIPTranslators"))
         Assert.Equal("EmergencyDayOutgoingAccessList:9,311,321", Holders(strDb, "group_device_id", "EmergencyDayOutgoingAccessList"))
+
+        ' Groups deleted together each close their gap, after one whose row was the last.
+        Add(strDb, FolderAreaCodes.kInitialRoutesArea, {302, "92004"})
+        Execute(strDb, "UPDATE FacilityGroupOutgoingAccess SET [order] = 3 WHERE device_id = 8; INSERT INTO FacilityGroupOutgoingAccess VALUES (400, 2, 9), (401, 1, 302)")
+        TaskSucceeds(strDb, AcsTaskId.kTaskDeleteDevice, FolderAreaCodes.kInitialRoutesArea, Change({302, 9}, {"92004", "92002"}, Nothing))
+        Assert.Equal({"400|1|3", "400|2|8"}, Rows(strDb, "SELECT * FROM FacilityGroupOutgoingAccess ORDER BY 1, 2"))
     End Sub
 
     <Fact>
@@ -385,13 +391,24 @@ Public Class DevicesTests
     <Fact>
     Public Sub AFailedAddShowsAndReturnsItsError()
         ' A single line needs its board's type, and board 9 does not exist.
-        Dim strDb = NewDatabase("Default.accdb")
+        Dim strDb = NewDatabase("Default.accdb", "INSERT INTO FileBasedMOH VALUES (1); INSERT INTO PasswordsSystem (password_id) VALUES (1)")
         Dim boxes As List(Of String) = Nothing
 
         Dim nResult = TaskResult(strDb, AcsTaskId.kTaskInsertDevice, FolderAreaCodes.kDigitalStationCardArea, Table({101, "1001", 9, 1, 1}), boxes)
 
         Assert.Single(boxes)
         Assert.NotEqual(0, nResult)
+
+        ' The same in the other handlers, whose adds here meet an id that is already taken.
+        For Each task In {Tuple.Create(AcsTaskId.kTaskInsertDevice, CInt(FolderAreaCodes.kPublicChargePlanArea), CObj(Table({8, "F8"}))),
+                          Tuple.Create(AcsTaskId.kTaskInsertDevice, CInt(FolderAreaCodes.kIPConnectionGroupArea), CObj(Table({8, "G8", 2}))),
+                          Tuple.Create(AcsTaskId.kTaskGetMoHFileData, 0, CObj(New Object() {New Object() {1}})),
+                          Tuple.Create(AcsTaskId.kTaskInsertSystemAccount, 0, CObj(New Object() {New Object() {1}})),
+                          Tuple.Create(AcsTaskId.kTaskGetKeyMapData, CInt(KEY_MAP_KEYSET), CObj(New Object() {New Object() {1}}))}
+            nResult = TaskResult(strDb, task.Item1, task.Item2, task.Item3, boxes)
+            Assert.Single(boxes)
+            Assert.NotEqual(0, nResult)
+        Next
     End Sub
 
 End Class

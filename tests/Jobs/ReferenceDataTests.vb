@@ -219,6 +219,11 @@ Public Class ReferenceDataTests
 
         Assert.Equal("0", strOut.Trim())
         Assert.Equal("1|0", Scalar(strDb, "SELECT (SELECT count(*) FROM DHCPServerSettings), (SELECT count(*) FROM DHCPServerOptions)"))
+
+        ' A database of a version with no folder of its own takes the highest one below it.
+        Execute(strDb, "UPDATE VersionDatabase SET build_id = 1; DELETE FROM DHCPServerSettings")
+        Assert.Equal("0", Run(IO.Path.Combine(strBin, "DBServerExample.exe"), strDb & " kTaskGetBoardRelatedIPConnectionSlots 0 x", strRegistry).Trim())
+        Assert.Equal("1", Scalar(strDb, "SELECT count(*) FROM DHCPServerSettings"))
     End Sub
 
     <Fact>
