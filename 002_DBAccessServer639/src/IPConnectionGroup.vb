@@ -24,8 +24,8 @@ Imports System.Runtime.InteropServices
 				Err.Raise(vbObjectError + 1, "DBAccessServer.HuntGroup", "Invalid Task ID is specified!")
 		End Select
 		
-NormalReturn: 
 		DoTask = 0
+NormalReturn: 
 		Exit Function
 		
 ErrorHandler: 
@@ -77,8 +77,11 @@ ErrorHandler:
 		
 		' Only the first record is read. An empty query result raises an error here, before any
 		' group is added.
-		lAutoExtensionID = rsListStation.Fields("device_id").Value
-		rsListStation.Close()
+		Try
+			lAutoExtensionID = rsListStation.Fields("device_id").Value
+		Finally
+			rsListStation.Close()
+		End Try
 		
 		ITEMS_BEGINNING = LBound(arrTaskData, 2)
 		ITEMS_END = UBound(arrTaskData, 2)
