@@ -71,7 +71,7 @@ Friend Class delta20380
         rsT.Close()
         frController.IncrementProgress()
 
-        ' Corrections to small timer value in Bug 5244
+        ' Corrections to small timer value
         rsT = dbTgt.OpenRecordset("TimersAndLimits")
         ' Only the current row is checked, so TimersAndLimits is treated as a single row table. On
         ' an empty table the field read raises an error into Err_Handler.

@@ -28,7 +28,6 @@ Friend Class delta205123
 
         Dim rsT As Recordset
 
-        ' Bug 6999
         ' for software version 1.x the widget migration may have populate
         ' the basic_voicemail_ports which are obsolete.  Set them to zero.
         rsT = dbTgt.OpenRecordset("IPChannelAllocations")
@@ -46,7 +45,6 @@ Friend Class delta205123
         frController.IncrementProgress()
         rsT = Nothing
 
-        ' Bug 6992
         ' Set remote server NAT type to 'Not Used' if they want the Server IP to be their Hostname
         Dim sq As String
         Dim nDeviceID As Integer

@@ -28,7 +28,6 @@ Friend Class delta205156
 
         Dim rsT As Recordset
 
-        ' Bug 7471
         ' 5 channels have been allocated in Ver 1.x for IP fax which are deprecated.
         ' The change is limited to maximum of 6 channels only if the allocated numbers 
         ' of IP Fax channels are more than six from data base earlier versions of R2.

@@ -33,7 +33,6 @@ Friend Class delta207200
         Dim rsPD As Recordset
         Dim rsB As Recordset
 
-        ' Bug 7546
         rsIP = dbTgt.OpenRecordset("IPConnections")
         ' Only 1.x sources are changed. Other sources only open, close and count progress.
         If m_majorSrcVersion = 1 Then

@@ -30,7 +30,7 @@ Friend Class delta22117
 
         Dim rsMD As Recordset
 
-        ' Work Item 8374 Minimum Phantom timeslot
+        ' Minimum Phantom timeslot
         If m_nTargetCPUType = 878 Then
             nPhDevs = 75                      'ECS_PHANTOM_BOARDS
         ElseIf m_nTargetCPUType = 879 Then

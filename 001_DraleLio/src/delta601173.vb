@@ -31,7 +31,6 @@ Friend Class delta601173
     End Function
 
     Public Sub ApplyTo(ByRef dbSrc As Database, ByRef dbTgt As Database, ByRef frController As frMain)
-        ' Axx 2951 & Axx 2952
         On Error GoTo Proc_Err
 
         Dim dbRs As Recordset

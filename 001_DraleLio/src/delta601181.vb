@@ -27,7 +27,6 @@ Friend Class delta601181
     End Function
 
     Public Sub ApplyTo(ByRef dbSrc As Database, ByRef dbTgt As Database, ByRef frController As frMain)
-        ' Axx 3151
         On Error GoTo Proc_Err
 
         Dim dbRs As Recordset

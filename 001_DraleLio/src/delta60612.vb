@@ -37,7 +37,6 @@ Friend Class delta60612
 
         ' Rows come from m_dbDefault and go to m_dbTarget, not the dbSrc and dbTgt parameters.
         TransferTableData(m_dbDefault, "DHCPIPAddressRanges", m_dbTarget, "DHCPIPAddressRanges", "range_id", False, 0, False, False)
-        'begin Axx 1973
         frController.IncrementProgress()
         TransferTableData(m_dbDefault, "DHCPServerOptions", m_dbTarget, "DHCPServerOptions", "option_definition_id", False, 0, False, False)
         frController.IncrementProgress()
@@ -47,7 +46,6 @@ Friend Class delta60612
         frController.IncrementProgress()
         TransferTableData(m_dbDefault, "DHCPServerSubnets", m_dbTarget, "DHCPServerSubnets", "subnet_id", False, 0, False, False)
         frController.IncrementProgress()
-        'end Axx 1973
 
         rstSettings = dbTgt.OpenRecordset("PasswordsSystem")
         ' The body runs before EOF is tested, so an empty PasswordsSystem raises an error on the

@@ -30,7 +30,6 @@ Friend Class delta60948
     End Function
 
     Public Sub ApplyTo(ByRef dbSrc As Database, ByRef dbTgt As Database, ByRef frController As frMain)
-        ' Axx 2444
         On Error GoTo Proc_Err
 
         Dim rstDefault As Recordset

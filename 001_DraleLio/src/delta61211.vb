@@ -30,7 +30,6 @@ Friend Class delta61211
     End Function
 
     Public Sub ApplyTo(ByRef dbSrc As Database, ByRef dbTgt As Database, ByRef frController As frMain)
-        ' Axx 2538
         On Error GoTo Proc_Err
         Dim rst1 As Recordset
 

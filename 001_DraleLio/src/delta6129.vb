@@ -30,7 +30,6 @@ Friend Class delta6129
     End Function
 
     Public Sub ApplyTo(ByRef dbSrc As Database, ByRef dbTgt As Database, ByRef frController As frMain)
-        ' Axx 3150
         On Error GoTo Proc_Err
 
         Dim rstTarget As Recordset

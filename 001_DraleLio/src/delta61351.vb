@@ -32,7 +32,6 @@ Friend Class delta61351
     Public Sub ApplyTo(ByRef dbSrc As Database, ByRef dbTgt As Database, ByRef frController As frMain)
         On Error GoTo Proc_Err
 
-        'Axx 3006
         Dim rst1 As Recordset
         Dim rst3 As Recordset
         Dim rst4 As Recordset
@@ -82,11 +81,10 @@ Friend Class delta61351
                 rst1.MoveNext()
             Loop
             rst1.Close()
-        End If 'end case 3006 bug fix
+        End If
         frController.IncrementProgress()
 
 
-        'Axx 2952
         dbSQL4 = "SELECT DISTINCT username_6_0_plus FROM PasswordsSystem WHERE username_6_0_plus NOT LIKE 'admin' AND username_6_0_plus NOT LIKE 'support' AND username_6_0_plus NOT IN (SELECT login FROM Users)"
         ' These are logins in PasswordsSystem with no Users row, except admin and support.
         dbRs = dbTgt.OpenRecordset(dbSQL4)

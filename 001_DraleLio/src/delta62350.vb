@@ -30,7 +30,6 @@ Friend Class delta62350
     End Function
 
     Public Sub ApplyTo(ByRef dbSrc As Database, ByRef dbTgt As Database, ByRef frController As frMain)
-        'Axx 3220
         On Error GoTo Proc_Err
 
         frController.IncrementProgress()

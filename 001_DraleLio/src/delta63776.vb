@@ -41,7 +41,6 @@ Friend Class delta63776
 
         ' The change applies only when Range63776 is 1. Progress is counted either way.
         If Range63776 = 1 Then
-            'case 3318
             'update device_stations for anything camped on AFC landline to GSM landline
             dbSQL = "SELECT Stations.device_id, Stations.afc_camped_on_to_this_dev_type_id FROM Stations, QueryStationsSIPAll WHERE Stations.device_id = QueryStationsSIPAll.device_id"
             dbRs = dbTgt.OpenRecordset(dbSQL)

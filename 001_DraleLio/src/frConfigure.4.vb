@@ -250,7 +250,6 @@ Partial Friend Class frConfigure
         rsmgcp = Nothing
         On Error GoTo ErrHandler
         bIsMGCPGateway = False
-        'DTS00067547849
         'set indication of MGCP device
         If InStr(m_nodContext.Text, "MGCP Gateway") > 0 Then
             ' The device id is the node name without its two-character prefix; Val turns a

@@ -370,7 +370,7 @@ Module modGlobal
     Public Range63776 As Byte = 0            'Range between  6.3.7.76  Actual Elderix product webUI BuildID range - latest configurations as 6.3.7.76
 
 
-    '******************************************* Logic added for the bug id: (49351–StationOptions Displayed with Default Values in Device List Page in Source Proj Webpage)
+    '******************************************* StationOptions must not be displayed with default values in the device list page of the source project webpage
     Public m_bPasswordsBlank As Boolean                             'Flag to check if the password fields are empty
     Public m_bPasswordsFirstEntry As Boolean                        'Flag to check if the first password is empty or not
     Public m_bPasswordsAtLeastOneNotBlank As Boolean                'Flag to check if at least one password field contains values other than NULL
@@ -379,11 +379,10 @@ Module modGlobal
     Public ConvertElderixToIT5K As ConvertElderixToIT5KClass      ' Class instance that acts as the container and access point for all Elderix to Callator 5000 conversion code.
     'Flag that denotes whether dual T line cards are to be used in the AXS to IT5K boards conversion.
     Public m_bDualT1 As Boolean
-    '(Item #239)
     Public m_nMaxBoards As Short
 
     'Lists for displaying Digital Lists
-    Public m_strDigitalEndpointText As String '(Item #116)
+    Public m_strDigitalEndpointText As String
     ''' <summary>
     ''' VB bounds are upper indexes, so this holds 1793 rows of 4 values.
     ''' </summary>
@@ -782,7 +781,7 @@ Module modGlobal
             Case 1006
                 GetBoardName = STR_T1M_MODULE
             Case 1007
-                GetBoardName = STR_T1M2_MODULE  'Item #748 - DualT1 handling
+                GetBoardName = STR_T1M2_MODULE  'DualT1 handling
 
                 'CPU cards.
             Case BOARD_TYPE_CPU_064, BOARD_TYPE_CPU_CF_SINGLE 'added to support the 'Cobalt Faithful Configurations' (Single Assembly Specification)
@@ -857,7 +856,7 @@ Module modGlobal
                 GetBoardName = "Loop Start - 4 Module"
             Case 881
                 GetBoardName = "Single Line - 4 Module"
-            Case 998 'ITK-57080 UK  Problem with install singleline 4 module into Integrated setup
+            Case 998 'UK  Problem with install singleline 4 module into Integrated setup
                 GetBoardName = "Single Line - 4 Module"
             Case 999
                 GetBoardName = "Single Line - 8 Module"
@@ -911,7 +910,7 @@ Module modGlobal
         ElseIf Right(strText, 7) = " E1/PRI" Then
             nBoardType = 1046
             ' Single lines.
-            '#Item625 - single line board added for HX
+            'single line board added for HX
         ElseIf BoardTypeIs(strText, "Single Line") Then
             If InStr(strText, " Ports") > 0 Then
                 ' " Ports" text maps to 881, which GetBoardName reports as "Single Line - 4
@@ -1128,7 +1127,7 @@ Module modGlobal
         If m_bConfigurationDone Then
             ' Undo code goes in here.
         End If
-        '#Item99 fatal error handling
+        'fatal error handling
         m_strError = strMessage
         m_bAbort = True
         m_bErrorOccurred = True
@@ -1242,7 +1241,7 @@ Module modGlobal
                 strSlot = CStr(nPos)
             End If
         ElseIf Left(strText, 3) = "DEI" Then
-            ' Item 985 - interface numbering is different in HX ...
+            ' interface numbering is different in HX ...
             nPos = CShort(Mid(strText, 6, 1))
             If nPos >= 20 Then
                 nPos = nPos - 16
@@ -1252,7 +1251,6 @@ Module modGlobal
             ' digit is read for each number, at characters 6 and 12.
             strSlot = CStr(CDbl(Mid(strText, 12, 1)) + 3 + ((nPos - 1) * 8))
         ElseIf Left(strText, 4) = "Loop" Then
-            ' Bug 47830
             strSlot = CStr(10)  ' Force it to 10 since it is an LSA circuit
         ElseIf Left(strText, 6) = "Single" Then
             strSlot = CStr(11)
@@ -1559,7 +1557,7 @@ ErrorHandler:
         Dim strSQL As String
 
         strSQL = "SELECT * FROM " & strSrcTable
-        ' Modified below "If statement" to the following form to avoid Error# 3001 (Invalid argument) from occuring(Item #53)..
+        ' Modified below "If statement" to the following form to avoid Error# 3001 (Invalid argument) from occuring..
         If strCheckKey <> "" And bSortByCheckKey Then
             strSQL = strSQL & " ORDER BY " & strCheckKey
         End If
@@ -1568,7 +1566,7 @@ ErrorHandler:
         rstSrc = dbSrc.OpenRecordset(strSQL, RecordsetTypeEnum.dbOpenSnapshot, RecordsetOptionEnum.dbReadOnly)
 
         strSQL = "SELECT * FROM " & strTgtTable
-        ' Modified below "If statement" to the following form to avoid Error# 3001 (Invalid argument) from occuring(Item #53)..
+        ' Modified below "If statement" to the following form to avoid Error# 3001 (Invalid argument) from occuring..
         If strCheckKey <> "" And bSortByCheckKey Then
             strSQL = strSQL & " ORDER BY " & strCheckKey
         End If
@@ -1703,7 +1701,7 @@ ErrorHandler:
     End Sub
 
 
-    'Bug #33091 - F/a error string - Display a Warning message to the user in case of a F/A error - moved from Both the classes - ConvertAxx
+    'F/a error string - Display a Warning message to the user in case of a F/A error - moved from Both the classes
     'Log a string to the migration file and display the string on screen
     Public Sub WriteWarningToPipeAndLog(ByVal strMessage As String)
         Dim strLogString As String

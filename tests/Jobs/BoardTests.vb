@@ -2,7 +2,7 @@ Imports Xunit
 Imports DBAccessServer_6_3_9
 Imports DBAccessServer_6_3_9.Common
 
-''' <summary>Job 9: boards, BRI and T1 ports, SPID/DN/TEI and hardware addresses through DBServer.</summary>
+''' <summary>Boards, BRI and T1 ports, SPID/DN/TEI and hardware addresses through DBServer.</summary>
 Public Class BoardTests
 
     Private m_lstBoxes As List(Of String)

@@ -2,7 +2,7 @@ Imports System.Threading.Tasks
 Imports Xunit
 
 ''' <summary>
-''' DraleLio job 3, the hardware upgrade during the conversion, run as the product runs it
+''' The hardware upgrade during the conversion, run as the product runs it
 ''' (ConversionTests' helpers) on the test source plus tests/data/cabinet.sql, with the CPU in slot 8
 ''' that each upgrade path starts from. DraleLio's message boxes are answered as a user answers them.
 ''' </summary>

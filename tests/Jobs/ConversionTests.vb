@@ -2,7 +2,7 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' DraleLio jobs 1, 2 and 6, run as the product runs them: the product stand-in registers the
+''' Conversions run as the product runs them: the product stand-in registers the
 ''' 6.3.9.0 version folder in a private Mono registry and launches DraleLio on a source that
 ''' tests/data/build-site.sh builds, printing the frames that come through the pipe.
 ''' </summary>

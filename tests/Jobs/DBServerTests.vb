@@ -2,7 +2,7 @@ Imports Xunit
 Imports DBAccessServer_6_3_9
 Imports DBAccessServer_6_3_9.Common
 
-''' <summary>Job 7: open the database and run one task in a transaction.</summary>
+''' <summary>DBServer: open the database and run one task in a transaction.</summary>
 Public Class DBServerTests
 
     Private Function Server(ByVal strDb As String) As DBServer

@@ -3,7 +3,7 @@ Imports DBAccessServer_6_3_9
 Imports DBAccessServer_6_3_9.Common
 
 ''' <summary>
-''' Job 8, first half: each device class adds devices, changes their extensions and deletes them
+''' Each device class adds devices, changes their extensions and deletes them
 ''' through DBServer.DoTask on the shipped Default.accdb; then the cleanup and extension rules the
 ''' handlers share.
 ''' </summary>

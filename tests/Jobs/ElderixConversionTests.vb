@@ -5,7 +5,7 @@ Imports System.Threading.Tasks
 Imports Xunit
 
 ''' <summary>
-''' DraleLio jobs 4 and 5: a site of the other platform (tests/data/elderix.sql) converted with
+''' A site of the other platform (tests/data/elderix.sql) converted with
 ''' hardware value 1 as the product runs it (ConversionTests' helpers), the test laying the old
 ''' hardware out on the frConfigure screen as a user does, with xdotool on an X display of the
 ''' conversion's own that the 924 x 495 screen fits on (xvfb-run's is too small).

@@ -3,7 +3,7 @@ Imports DBAccessServer_6_3_9
 Imports DBAccessServer_6_3_9.Common
 
 ''' <summary>
-''' Job 8, second half: off-node devices, nodes, applications, fax documents, digit translation,
+''' Off-node devices, nodes, applications, fax documents, digit translation,
 ''' feature codes, DSS devices, IP connections and groups, network groups, SIP peers, phones and
 ''' applications and voice portals, added, renamed and deleted through DBServer.DoTask on the
 ''' shipped database (its own devices end at device_id 8, so new ones are numbered from 9).

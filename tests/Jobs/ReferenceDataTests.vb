@@ -3,7 +3,7 @@ Imports DBAccessServer_6_3_9
 Imports DBAccessServer_6_3_9.Common
 
 ''' <summary>
-''' Job 10: reference data through DBServer.DoTask, as the caller runs each task; deletes also clear
+''' Reference data through DBServer.DoTask, as the caller runs each task; deletes also clear
 ''' the references their cleanup rules name.
 ''' </summary>
 Public Class ReferenceDataTests
