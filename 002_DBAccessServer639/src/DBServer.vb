@@ -248,28 +248,28 @@ ErrHndlr:
                         'references to that object.  However, for actions in which only one
                         'reference for an object needs to be updated, this case is executed.
                         For i = 0 To UBound(arrTaskData, 1)
-                            ' Here arrTaskData is two-dimensional. Each row holds a device id, an
-                            ' old position and a new position, counted from 0. All rows run in
+                            ' Here arrTaskData is two-dimensional. Each row holds a device id, a
+                            ' new position and an old position, counted from 0. All rows run in
                             ' this one transaction, so a failure in any row undoes them all.
                             lDeviceID = arrTaskData(i, 0)
-                            nOldOrder = arrTaskData(i, 1)
-                            nNewOrder = arrTaskData(i, 2)
+                            nNewOrder = arrTaskData(i, 1)
+                            nOldOrder = arrTaskData(i, 2)
                             ' Rows come back sorted by the order field, so a record's place in the
                             ' recordset is its position.
                             sSql = "SELECT * FROM SIPRouteSets WHERE SIPRouteSets.device_id = " & lDeviceID & " ORDER BY SIPRouteSets.order;"
                             rs = m_dbDatabase.OpenRecordset(sSql)
 
                             With rs
-                                ' In both branches the row found at position nNewOrder ends at
-                                ' position nOldOrder, and the rows between shift by one.
-                                If nOldOrder < nNewOrder Then
+                                ' In both branches the row found at position nOldOrder ends at
+                                ' position nNewOrder, and the rows between shift by one.
+                                If nNewOrder < nOldOrder Then
                                     ' MoveLast comes first so RecordCount counts every row; a
                                     ' dynaset counts only rows already visited.
                                     .MoveLast()
-                                    ' Steps back RecordCount - 1 - nNewOrder rows to reach
-                                    ' position nNewOrder. For an in-range nNewOrder the loop
-                                    ' leaves nOri equal to nNewOrder.
-                                    For nOri = rs.RecordCount - 1 To nNewOrder + 1 Step -1
+                                    ' Steps back RecordCount - 1 - nOldOrder rows to reach
+                                    ' position nOldOrder. For an in-range nOldOrder the loop
+                                    ' leaves nOri equal to nOldOrder.
+                                    For nOri = rs.RecordCount - 1 To nOldOrder + 1 Step -1
                                         .MovePrevious()
                                     Next nOri
 
@@ -282,11 +282,11 @@ ErrHndlr:
                                     .Update()
 
                                     .MovePrevious()
-                                    ' Rows from position nNewOrder - 1 back to nOldOrder each move
-                                    ' up one order number. Example: orders 1..5, nOldOrder 1,
-                                    ' nNewOrder 3. The row with order 4 is parked, orders 3 and 2
+                                    ' Rows from position nOldOrder - 1 back to nNewOrder each move
+                                    ' up one order number. Example: orders 1..5, nNewOrder 1,
+                                    ' nOldOrder 3. The row with order 4 is parked, orders 3 and 2
                                     ' become 4 and 3, and the parked row gets 2.
-                                    While nOri <> nOldOrder
+                                    While nOri <> nNewOrder
                                         .Edit()
                                         ' DAO field names ignore case, so "Order" and "order" are
                                         ' the same field.
@@ -297,26 +297,26 @@ ErrHndlr:
                                     End While
 
                                     ' The cursor has moved, so this walks back to position
-                                    ' nNewOrder again to reach the parked row.
+                                    ' nOldOrder again to reach the parked row.
                                     .MoveLast()
-                                    For nOri = rs.RecordCount - 1 To nNewOrder + 1 Step -1
+                                    For nOri = rs.RecordCount - 1 To nOldOrder + 1 Step -1
                                         .MovePrevious()
                                     Next nOri
                                     .Edit()
-                                    ' Writing nOldOrder + 1 treats stored orders as one above the
+                                    ' Writing nNewOrder + 1 treats stored orders as one above the
                                     ' 0-based position.
-                                    .Fields("Order").Value = nOldOrder + 1
+                                    .Fields("Order").Value = nNewOrder + 1
                                     .Update()
                                 Else
-                                    ' A fresh recordset starts on its first row, so nNewOrder
-                                    ' MoveNext calls reach position nNewOrder and leave nOri equal
-                                    ' to nNewOrder. Equal positions also land in this branch; the
-                                    ' row is then only rewritten with order nOldOrder + 1.
-                                    For nOri = 0 To nNewOrder - 1
+                                    ' A fresh recordset starts on its first row, so nOldOrder
+                                    ' MoveNext calls reach position nOldOrder and leave nOri equal
+                                    ' to nOldOrder. Equal positions also land in this branch; the
+                                    ' row is then only rewritten with order nNewOrder + 1.
+                                    For nOri = 0 To nOldOrder - 1
                                         .MoveNext()
                                     Next nOri
 
-                                    nDest = nOldOrder + 1
+                                    nDest = nNewOrder + 1
 
                                     .Edit()
                                     ' Parked at 0 for the same reason as in the other branch.
@@ -324,13 +324,13 @@ ErrHndlr:
                                     .Update()
 
                                     .MoveNext()
-                                    ' Rows from nNewOrder + 1 to nOldOrder each drop one order
-                                    ' number. Example: orders 1..5, nOldOrder 3, nNewOrder 1.
+                                    ' Rows from nOldOrder + 1 to nNewOrder each drop one order
+                                    ' number. Example: orders 1..5, nNewOrder 3, nOldOrder 1.
                                     ' Order 2 is parked, 3 and 4 become 2 and 3, and the parked
                                     ' row gets 4. Positions must lie within 0 to RecordCount - 1.
                                     ' A move past the last row leaves no current record, the next
                                     ' Edit raises, and the whole task rolls back.
-                                    While nOri <> nOldOrder
+                                    While nOri <> nNewOrder
                                         .Edit()
                                         .Fields("Order").Value = .Fields("order").Value - 1
                                         .Update()
@@ -341,7 +341,7 @@ ErrHndlr:
                                     ' The cursor is past the parked row, so this counts forward
                                     ' again from the start.
                                     .MoveFirst()
-                                    For nOri = 0 To nNewOrder - 1
+                                    For nOri = 0 To nOldOrder - 1
                                         .MoveNext()
                                     Next nOri
                                     .Edit()

@@ -9,15 +9,15 @@ Public Sub Move_Devices(ByRef dbDatabase As Access.Database, ByRef arrTaskData A
     Dim nNewPos As Short
     
     ' Rows run in array order, so each move sees the ordering left by the move before it. Column 0
-    ' is the device id and columns 1 and 2 are positions.
+    ' is a device of the type to reorder; the device at the position in column 2 moves to column 1's.
     For nCount = 0 To UBound(arrTaskData, 1)
         ' Get the required data
         nDeviceID = arrTaskData(nCount, 0)
-        nOldPos = arrTaskData(nCount, 1)
-        nNewPos = arrTaskData(nCount, 2)
+        nNewPos = arrTaskData(nCount, 1)
+        nOldPos = arrTaskData(nCount, 2)
         
         ' Make the move
-        Call Move_Device(dbDatabase, nDeviceID, nOldPos, nNewPos)
+        Call Move_Device(dbDatabase, nDeviceID, nNewPos, nOldPos)
     Next nCount
 End Sub
 

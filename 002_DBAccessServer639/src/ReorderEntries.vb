@@ -27,26 +27,26 @@ Friend Class ReorderEntries
 
         qdf = dbDatabase.CreateQueryDef("", "PARAMETERS pDeviceID Long; SELECT * FROM [" & TableName(dbDatabase, lFolderType) & _
                                         "] WHERE device_id = pDeviceID ORDER BY [order];")
-        ' Each row holds a device id, an old and a new position, counted from 0; a stored order is
-        ' its position + 1. The entry at the new position is parked at 0, the entries between
-        ' shift by one towards the new position, and the parked entry takes the old one.
+        ' Each row holds a device id, a new and an old position, counted from 0; a stored order is
+        ' its position + 1. The entry at the old position is parked at 0, the entries between
+        ' shift by one towards the old position, and the parked entry takes the new one.
         For i = 0 To UBound(arrTaskData, 1)
             qdf.Parameters("pDeviceID").Value = arrTaskData(i, 0)
-            nOldOrder = arrTaskData(i, 1)
-            nNewOrder = arrTaskData(i, 2)
+            nNewOrder = arrTaskData(i, 1)
+            nOldOrder = arrTaskData(i, 2)
             rs = qdf.OpenRecordset(RecordsetTypeEnum.dbOpenDynaset)
 
-            SetOrder(rs, nNewOrder, 0)
-            If nOldOrder < nNewOrder Then
-                For nPos = nNewOrder - 1 To nOldOrder Step -1
+            SetOrder(rs, nOldOrder, 0)
+            If nNewOrder < nOldOrder Then
+                For nPos = nOldOrder - 1 To nNewOrder Step -1
                     SetOrder(rs, nPos, nPos + 2)
                 Next nPos
             Else
-                For nPos = nNewOrder + 1 To nOldOrder
+                For nPos = nOldOrder + 1 To nNewOrder
                     SetOrder(rs, nPos, nPos)
                 Next nPos
             End If
-            SetOrder(rs, nNewOrder, nOldOrder + 1)
+            SetOrder(rs, nOldOrder, nNewOrder + 1)
             rs.Close()
         Next i
     End Sub

@@ -266,7 +266,7 @@ Public Class ReferenceDataTests
     Private Const ROUTE_SET_ORDER As String = "SELECT group_concat(tag || [order], ' ') FROM (SELECT * FROM SIPRouteSets ORDER BY device_id, [order])"
 
     <Fact>
-    Public Sub TrunkDescriptionReorderMovesTheEntryAtTheNewPositionToTheOld()
+    Public Sub TrunkDescriptionReorderMovesTheEntryAtTheOldPositionToTheNew()
         Dim strDb = NewDatabase(, ROUTE_SETS)
 
         TaskSucceeds(strDb, AcsTaskId.kTaskGetTrunkDescription, 1022, New Object(,) {{7, 0, 2}, {7, 3, 1}, {8, 0, 1}})
