@@ -38,13 +38,13 @@ Friend Class delta112135
         Dim nRecordCount As Short
         Dim bModifyBoards As Boolean
         bModifyBoards = False
-        ' boardatten and nBoardCount hold the type_id found in slots 10 and 11, not a count. If
+        ' nSlot10Type and nSlot11Type hold the type_id found in slots 10 and 11. If
         ' either slot is absent, the value stays 0.
-        Dim boardatten As Short
-        Dim nBoardCount As Short
+        Dim nSlot10Type As Short
+        Dim nSlot11Type As Short
 
-        Dim bWasThree880 As Boolean
-        Dim bWasThree881 As Boolean
+        Dim bSlot4Was880 As Boolean
+        Dim bSlot5Was881 As Boolean
         Dim nDefaultBalance As Short
 
         Dim bWas880 As Boolean
@@ -54,8 +54,8 @@ Friend Class delta112135
         Dim b880 As Boolean
         Dim b881 As Boolean
 
-        bWasThree880 = False
-        bWasThree881 = False
+        bSlot4Was880 = False
+        bSlot5Was881 = False
 
         ' Record the board type found in position 10 and 11 in case the board order
         ' is not the default order.
@@ -65,19 +65,19 @@ Friend Class delta112135
             rs.Edit()
 
             If rs.Fields("slot_number").Value = "10" Then
-                boardatten = rs.Fields("type_id").Value
+                nSlot10Type = rs.Fields("type_id").Value
             End If
 
             If rs.Fields("slot_number").Value = "4" And rs.Fields("type_id").Value = "880" Then
-                bWasThree880 = True
+                bSlot4Was880 = True
             End If
 
             If rs.Fields("slot_number").Value = "5" And rs.Fields("type_id").Value = "881" Then
-                bWasThree881 = True
+                bSlot5Was881 = True
             End If
 
             If rs.Fields("slot_number").Value = "11" Then
-                nBoardCount = rs.Fields("type_id").Value
+                nSlot11Type = rs.Fields("type_id").Value
             End If
             rs.Update()
             rs.MoveNext()
@@ -97,27 +97,27 @@ Friend Class delta112135
 
             ' Check for default order which puts 880 and 881 in slots 4 and 5
             If rs.Fields("slot_number").Value = "4" And rs.Fields("type_id").Value = "880" Then
-                rs.Fields("type_id").Value = boardatten
+                rs.Fields("type_id").Value = nSlot10Type
                 rs.Fields("board_id").Value = "4"
                 bModifyBoards = True
             End If
 
 
             If rs.Fields("slot_number").Value = "5" And rs.Fields("type_id").Value = "881" Then
-                rs.Fields("type_id").Value = nBoardCount
+                rs.Fields("type_id").Value = nSlot11Type
                 rs.Fields("board_id").Value = "5"
                 bModifyBoards = True
             End If
 
             ' Check if some other sequence exists so we modify the board ids for them
-            If rs.Fields("slot_number").Value = "10" And rs.Fields("type_id").Value <> "880" And bWasThree880 Then
+            If rs.Fields("slot_number").Value = "10" And rs.Fields("type_id").Value <> "880" And bSlot4Was880 Then
                 ' move everything from 4 to 10 and 5 to 11
                 rs.Fields("type_id").Value = "880"
                 rs.Fields("board_id").Value = "10"
                 bModifyBoards = True
             End If
 
-            If rs.Fields("slot_number").Value = "11" And rs.Fields("type_id").Value <> "881" And bWasThree881 Then
+            If rs.Fields("slot_number").Value = "11" And rs.Fields("type_id").Value <> "881" And bSlot5Was881 Then
                 rs.Fields("type_id").Value = "881"
                 rs.Fields("board_id").Value = "11"
                 bModifyBoards = True
