@@ -3,8 +3,8 @@ Friend Module AddOrderedDevice
                                  ByRef nDeviceID As Integer, _
                                  ByRef nDeviceType As Short)
         Dim sSQL As String
-        Dim olddevID As Short
-        Dim nCurrentDeviceID As Short
+        Dim nMaxOrder As Short
+        Dim nOrder As Short
         Dim rs1, rs2 As Microsoft.Office.Interop.Access.Dao.Recordset
 
         ' Ordering is kept per device type: only devices of the same type are considered.
@@ -13,28 +13,28 @@ Friend Module AddOrderedDevice
 
         rs1 = dbDatabase.OpenRecordset(sSQL)
 
-        nCurrentDeviceID = olddevID = 0
+        nMaxOrder = 0
 
         With rs1
             ' Keeps the highest order seen. Example: orders 1, 2, 5 give 5, so the new device gets
             ' 6; with no rows it gets 1.
             Do While Not .EOF
-                nCurrentDeviceID = .Fields("order").Value
+                nOrder = .Fields("order").Value
 
-                If nCurrentDeviceID > olddevID Then olddevID = nCurrentDeviceID
+                If nOrder > nMaxOrder Then nMaxOrder = nOrder
 
                 .MoveNext()
             Loop
         End With
 
         rs2 = dbDatabase.OpenRecordset("DeviceOrdering", Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenTable, Microsoft.Office.Interop.Access.Dao.RecordsetOptionEnum.dbAppendOnly)
-        olddevID = olddevID + 1
+        nMaxOrder = nMaxOrder + 1
 
         With rs2
             .AddNew()
             .Fields("device_id").Value = nDeviceID
             ' The order is a Short, so values above 32767 overflow.
-            .Fields("Order").Value = olddevID
+            .Fields("Order").Value = nMaxOrder
             .Update()
         End With
 
