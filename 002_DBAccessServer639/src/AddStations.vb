@@ -59,8 +59,8 @@ Class AddStations
 
             ' Only these three device types get ring_ic_always_flag set; all others keep the
             ' table's default.
-            If nDeviceType = 120 Or nDeviceType = 742 Or _
-                                    nDeviceType = 850 Then
+            If nDeviceType = DEVICE_TYPE_SINGLE_LINE Or nDeviceType = DEVICE_TYPE_IP_SINGLE_LINE Or _
+                                    nDeviceType = DEVICE_TYPE_PHANTOM Then
                 .Fields("ring_ic_always_flag").Value = True
             End If
 
@@ -94,7 +94,7 @@ Class AddStations
             .Fields("network_group_device_id").Value = m_lngDefaultNetworkGroup
 
             ' set the remote_server_nat_type for 1058 phones and 1228 phones
-            If nDeviceType = 1058 Or nDeviceType = 1228 Then
+            If nDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT Or nDeviceType = DEVICE_TYPE_UCA_SOFTPHONE Then
                 ' Only 1058 and 1228 phones get an explicit NAT type of 0; other types keep the
                 ' column default.
                 .Fields("remote_server_nat_type").Value = 0
@@ -115,7 +115,7 @@ Class AddStations
             End If
 
             ' set the ports for the 1058 phones and the 1228 phones
-            If nDeviceType = 1058 Or nDeviceType = 1228 Then
+            If nDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT Or nDeviceType = DEVICE_TYPE_UCA_SOFTPHONE Then
                 .Fields("audio_stream_receive_port").Value = 50100
             End If
 

@@ -60,7 +60,7 @@ Class AddTrunks
         End If
 
         'If it is a node trunk, get the trunk group for the trunk on the node
-        If boolNewSlotPort And intDeviceType = 126 Then
+        If boolNewSlotPort And intDeviceType = DEVICE_TYPE_BCHANNEL Then
             qryNodeTrunkGroupSource = dbDatabase.QueryDefs("QueryNodeTrunkGroupByPort")
             ' Parameters are set by position: 0 is the board, 1 is the port.
             qryNodeTrunkGroupSource.Parameters(0).Value = intBoard
@@ -92,7 +92,7 @@ Class AddTrunks
         End With
 
         ' Now add to the IPDevices table for these trunk types
-        If intDeviceType = 781 Or intDeviceType = 780 Or intDeviceType = 802 Then
+        If intDeviceType = DEVICE_TYPE_MGCP_ENDPOINT Or intDeviceType = DEVICE_TYPE_MGCP_GATEWAY_AND_ENDPOINT Or intDeviceType = DEVICE_TYPE_SIP_TRUNK Then
 
             With rsFlat
                 .AddNew()

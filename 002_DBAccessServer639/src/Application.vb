@@ -55,7 +55,7 @@ L1:
 
 		' Only types 212 and 208 need these counts; otherwise both stay 0 and nothing is added for
 		' them.
-		If nDeviceType = 212 Or nDeviceType = 208 Then
+		If nDeviceType = DEVICE_TYPE_APPLICATION_CRA Or nDeviceType = DEVICE_TYPE_APPLICATION_STAR Then
 			Dim myRec As DAO.Recordset
 			myRec = dbDatabase.OpenRecordset("QueryMetaDatabaseAVDAP", DAO.RecordsetTypeEnum.dbOpenForwardOnly)
 			nDevTrans = myRec.Fields.Item("digit_translation_inputs").Value
@@ -71,9 +71,9 @@ L1:
 		m.Init(dbDatabase)
 		tbl = New AddGenericTable
 
-		If nDeviceType = 214 Or nDeviceType = 212 Or nDeviceType = 207 Then
+		If nDeviceType = DEVICE_TYPE_APPLICATION_AA Or nDeviceType = DEVICE_TYPE_APPLICATION_CRA Or nDeviceType = DEVICE_TYPE_APPLICATION_VM Then
 			' Type 214 gets 2 greetings, 212 and 207 get 1; other types never use this count.
-			nGreetings = IIf(nDeviceType = 214, 2, 1)
+			nGreetings = IIf(nDeviceType = DEVICE_TYPE_APPLICATION_AA, 2, 1)
 		End If
 
 		stars = New AddGenericTable
@@ -106,7 +106,7 @@ L1:
 
 			tblAutoListExt.Add(dbDatabase, "UserExtensionListExtensions", UserListExt, nDevicesID, Nothing)
 
-			If nDeviceType = 214 Or nDeviceType = 212 Or nDeviceType = 207 Then
+			If nDeviceType = DEVICE_TYPE_APPLICATION_AA Or nDeviceType = DEVICE_TYPE_APPLICATION_CRA Or nDeviceType = DEVICE_TYPE_APPLICATION_VM Then
 				'Add DeviceDayGreetings
 				tbl.Add(dbDatabase, "DeviceDayGreetings", nDevicesID, 1, nGreetings)
 
@@ -114,7 +114,7 @@ L1:
 				tbl.Add(dbDatabase, "DeviceNightGreetings", nDevicesID, 1, nGreetings)
 			End If
 
-			If nDeviceType = 212 Then
+			If nDeviceType = DEVICE_TYPE_APPLICATION_CRA Then
 				'Add CallRoutingAnnouncements
 				p.Add(dbDatabase, "CallRoutingAnnouncements", nDevicesID, Nothing, Nothing)
 
@@ -125,7 +125,7 @@ L1:
 				Next k
 			End If
 
-			If nDeviceType = 208 Then
+			If nDeviceType = DEVICE_TYPE_APPLICATION_STAR Then
 				'Add STARs
 				stars.Add(dbDatabase, "STARs", nDevicesID, Nothing, Nothing)
 

@@ -26,7 +26,7 @@ Module ChangeExtension
                 ' Only devices of type 1228 get the MAC address of their IPNetworkConfigurations
                 ' row rebuilt from the new extension. This recordset is opened and closed again
                 ' for each such device.
-                If deviceType = 1228 Then
+                If deviceType = DEVICE_TYPE_UCA_SOFTPHONE Then
                     rstInterface = dbDatabase.OpenRecordset("IPNetworkConfigurations", Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenDynaset)
                     rstInterface.FindFirst("device_id = " & arrDeviceIDs(nCounter))
                     If rstInterface.NoMatch = False Then
@@ -127,8 +127,8 @@ Module ChangeExtension
             If rstPhoneDevices.NoMatch = False Then
                 ' Types 1107 and 1108 are edited as phone devices. Types 201, 202 and 203 go to
                 ' the mailbox branch.
-                If rstPhoneDevices.Fields("device_type").Value = 1107 _
-                Or rstPhoneDevices.Fields("device_type").Value = 1108 Then
+                If rstPhoneDevices.Fields("device_type").Value = DEVICE_TYPE_SIP_ASSOCIATED_MAILBOX _
+                Or rstPhoneDevices.Fields("device_type").Value = DEVICE_TYPE_SIP_UNASSOCIATED_MAILBOX Then
                     rstPhoneDevices.Edit()
 
                     ' A value whose VarType is vbObject, such as Nothing, leaves Description
@@ -141,8 +141,8 @@ Module ChangeExtension
                     End If
                     ' Associating turns type 1108 into 1107. RemoveAssociatedMailboxFlags sets it
                     ' back to 1108.
-                    If rstPhoneDevices.Fields("device_type").Value = 1108 Then
-                        rstPhoneDevices.Fields("device_type").Value = 1107S
+                    If rstPhoneDevices.Fields("device_type").Value = DEVICE_TYPE_SIP_UNASSOCIATED_MAILBOX Then
+                        rstPhoneDevices.Fields("device_type").Value = DEVICE_TYPE_SIP_ASSOCIATED_MAILBOX
                     End If
                     rstPhoneDevices.Fields("node_id").Value = arrNodeIDs(nCounter)
 
@@ -179,7 +179,7 @@ Module ChangeExtension
                         If rstLocalMailboxes.Fields("associated_flag").Value = False Then
                             rstLocalMailboxes.Fields("associated_flag").Value = True
 
-                            If rstLocalMailboxes.Fields("device_type").Value = 201 Then
+                            If rstLocalMailboxes.Fields("device_type").Value = DEVICE_TYPE_LOCAL_MAILBOX Then
                                 If arrStationFlags(nCounter) Then
                                     ' The notification station is set only when the mailbox's
                                     ' device_id also appears in LocalMailboxes.
@@ -188,7 +188,7 @@ Module ChangeExtension
                                         rstLocalMailboxes.Fields("message_notification_station_id").Value = arrOwnerDeviceIDs(nCounter)
                                     End If
                                 End If
-                            ElseIf rstLocalMailboxes.Fields("device_type").Value = 202 Then
+                            ElseIf rstLocalMailboxes.Fields("device_type").Value = DEVICE_TYPE_OFF_NODE_MAILBOX Then
                                 rstLocalOffNodeMailboxes.FindFirst("device_id = " & rstLocalMailboxes.Fields("device_id").Value)
                                 If Not rstLocalOffNodeMailboxes.NoMatch Then
                                     rstLocalMailboxes.Fields("remote_mailbox_extension").Value = arrExtensions(nCounter)

@@ -83,13 +83,13 @@ ErrorHandler:
         Dim addDeviceResult As Integer
         ' Device types other than 1314, 1315 and 1267 are still added, with empty default network
         ' and general types.
-        If nDeviceType = 1314 Then
+        If nDeviceType = DEVICE_TYPE_REMOTE_CLICK_TO_CALL_DEV Then
             nlDefaultNetworkType = "OfficeLink"
             nlDefaultGeneralType = "OfficeLink"
-        ElseIf nDeviceType = 1315 Then
+        ElseIf nDeviceType = DEVICE_TYPE_CNF_ASSISTANT_IVR Then
             nlDefaultNetworkType = "Conference Assistant"
             nlDefaultGeneralType = "CONFERENCE"
-        ElseIf nDeviceType = 1267 Then
+        ElseIf nDeviceType = DEVICE_TYPE_VOICE_PORTAL Then
             nlDefaultNetworkType = "Config Assistant"
             nlDefaultGeneralType = "ASSISTANT"
         End If
@@ -107,7 +107,7 @@ ErrorHandler:
 
             ' Type 1314 gets no IVRBaseConfiguration row. Every other type gets exactly one row
             ' per added device.
-            If nDeviceType <> 1314 Then
+            If nDeviceType <> DEVICE_TYPE_REMOTE_CLICK_TO_CALL_DEV Then
                 'Add to IVRBaseConfiguration
                 rsTable = dbDatabase.OpenRecordset("IVRBaseConfiguration", RecordsetTypeEnum.dbOpenTable, RecordsetOptionEnum.dbAppendOnly)
                 With rsTable
@@ -116,7 +116,7 @@ ErrorHandler:
                     .Fields("device_id").Value = lNewDeviceID
                     ' Only type 1315 sets maximum_concurrent_calls, to 20. Other types keep the
                     ' table's default value.
-                    If nDeviceType = 1315 Then
+                    If nDeviceType = DEVICE_TYPE_CNF_ASSISTANT_IVR Then
                         .Fields("maximum_concurrent_calls").Value = 20
                     End If
 

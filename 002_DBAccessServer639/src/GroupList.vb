@@ -73,7 +73,7 @@ ErrHandler:
             ' The returned device ID is the key for the matching SIPMBDevices row.
             lDeviceID = oAddDevices.Add(dbDatabase, lHandId, nDeviceType, strDeviceName, Nothing, Nothing, Nothing)
 
-            If nDeviceType = 1109 Then
+            If nDeviceType = DEVICE_TYPE_SIP_GROUP_LIST Then
                 lType = arrTaskData(nIndex, nColumnLower + 2)
                 Call oAddGenericTable.Add(dbDatabase, "SIPMBDevices", lDeviceID, lType, 1)
             End If
@@ -96,7 +96,7 @@ ErrHandler:
         Else
             ' Both tables are keyed by the device ID in arrTaskData(0).
             Call AddDeleteGeneric.Del_GenericTable(dbDatabase, "Devices", arrTaskData(0))
-            If nDeviceType = 1109 Then
+            If nDeviceType = DEVICE_TYPE_SIP_GROUP_LIST Then
                 Call AddDeleteGeneric.Del_GenericTable(dbDatabase, "SIPMBDevices", arrTaskData(0))
             End If
 

@@ -61,11 +61,11 @@ ErrorHandler:
 
             ' Types 146, 143 and 851 share OffNodeStations. A type not listed here gets no
             ' type-specific row.
-            If nDeviceType = 146 Or nDeviceType = 143 Or nDeviceType = 851 Then
+            If nDeviceType = DEVICE_TYPE_OFF_NODE_KEYSET Or nDeviceType = DEVICE_TYPE_OFF_NODE_SINGLE_LINE Or nDeviceType = DEVICE_TYPE_OFF_NODE_PHANTOM Then
                 AddGeneric.Add(dbDatabase, "OffNodeStations", nGenericId)
-            ElseIf nDeviceType = 144 Then
+            ElseIf nDeviceType = DEVICE_TYPE_OFF_NODE_HUNT_GROUP Then
                 AddGeneric.Add(dbDatabase, "OffNodeHuntGroups", nGenericId)
-            ElseIf nDeviceType = 698 Then
+            ElseIf nDeviceType = DEVICE_TYPE_NODE_IP_CONNECTION Then
                 AddGeneric.Add(dbDatabase, "IPConnectionsOffNode", nGenericId)
             End If
         Next

@@ -105,7 +105,7 @@ DoTaskError:
                 .Fields("transfer_recall_destination_device_id").Value = CInt(lDeviceId)
                 .Fields("attendant_device_id").Value = CInt(lAttendent)
                 ' Only device type 1098 sets the prompt flag; other types keep the table default.
-                If nDeviceType = 1098 Then
+                If nDeviceType = DEVICE_TYPE_SIP_VOICE_MAIL Then
                     .Fields("prompt_for_mb_on_xfr").Value = True
                 End If
                 ' Each row is committed on its own, so rows written before a later row fails are

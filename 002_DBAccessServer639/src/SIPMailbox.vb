@@ -90,7 +90,7 @@ DoTaskError:
             nUserType = arrTaskData(lFirstLoop, nSecondDimLBound + 2)
             ' Only device type 1107 reads the SMDI columns at offsets 3 to 7 and passes the time,
             ' mailbox DN and port id to the Devices row.
-            If (nDeviceType = 1107) Then
+            If (nDeviceType = DEVICE_TYPE_SIP_ASSOCIATED_MAILBOX) Then
                 strSMDIPort = arrTaskData(lFirstLoop, nSecondDimLBound + 3)
                 lSMDITime = arrTaskData(lFirstLoop, nSecondDimLBound + 4)
                 strSMDIMailboxDN = arrTaskData(lFirstLoop, nSecondDimLBound + 5)

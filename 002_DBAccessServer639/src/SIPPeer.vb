@@ -94,19 +94,19 @@ ErrHandler:
 
                 ' Device types 1095, 1096 and 1276 each get extra settings. Other types keep only the
                 ' network group set above.
-                If nDeviceType = 1095 Then
+                If nDeviceType = DEVICE_TYPE_SIP_VM Then
                     sQueryString = "UPDATE SIPTranslators SET display_supported = 1 WHERE device_id = " & nDeviceId
 
                     Call dbDatabase.Execute(sQueryString)
                 End If
 
-                If nDeviceType = 1096 Then
+                If nDeviceType = DEVICE_TYPE_SIP_TRUNK_GROUP Then
                     sQueryString = "UPDATE SIPTranslators SET message_waiting_indication_enabled = No WHERE device_id = " & nDeviceId
                     Call dbDatabase.Execute(sQueryString)
                 
                 End If
 
-                If nDeviceType = 1276 Then
+                If nDeviceType = DEVICE_TYPE_SIP_PHONE_GROUP Then
                     sQueryString = "UPDATE SIPTranslators SET static_binding = No, early_media_supported = Yes, keep_alive_ping_enabled = No, call_failure_threshold = 0, message_waiting_indication_enabled = No, enable_authentication = Yes, maximum_concurrent_calls = 1 WHERE device_id = " & nDeviceId
 
                     Call dbDatabase.Execute(sQueryString)

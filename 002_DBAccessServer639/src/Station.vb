@@ -74,21 +74,21 @@ DBAccessErr:
         ' nAutoKeysetId is only loaded for the types that are added to the keyset auto extension
         ' list below. This list must match the branches that use it, or those types would be added
         ' to list 0.
-        If nDeviceType = 119 _
-            Or nDeviceType = 741 _
-            Or nDeviceType = 890 _
-            Or nDeviceType = 1058 _
-            Or nDeviceType = 1228 Then
+        If nDeviceType = DEVICE_TYPE_KEYSET _
+            Or nDeviceType = DEVICE_TYPE_IP_KEYSET _
+            Or nDeviceType = DEVICE_TYPE_IP_SOFTPHONE _
+            Or nDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT _
+            Or nDeviceType = DEVICE_TYPE_UCA_SOFTPHONE Then
             rstQuery = dbDatabase.OpenRecordset("QueryAutoExtensionListKeyset", Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenForwardOnly)
             nAutoKeysetId = rstQuery.Fields("device_id").Value
             rstQuery.Close()
-        ElseIf nDeviceType = 801 Then
+        ElseIf nDeviceType = DEVICE_TYPE_SIP_KEYSET Then
             rstQuery = dbDatabase.OpenRecordset("QueryAutoExtensionListKeyset", Microsoft.Office.Interop.Access.Dao.RecordsetTypeEnum.dbOpenForwardOnly)
             nAutoKeysetId = rstQuery.Fields("device_id").Value
             rstQuery.Close()
-        ElseIf nDeviceType = 120 _
-            Or nDeviceType = 742 Then
-        ElseIf nDeviceType = 578 Then
+        ElseIf nDeviceType = DEVICE_TYPE_SINGLE_LINE _
+            Or nDeviceType = DEVICE_TYPE_IP_SINGLE_LINE Then
+        ElseIf nDeviceType = DEVICE_TYPE_BCHANNEL_STATION Then
             'not supported for add
         End If
 
@@ -114,12 +114,12 @@ DBAccessErr:
 
             'add a single line if the station is a single line type or add a voice board if it is
             'a digital or analog station type
-            If nDeviceType <> 850 _
-                And nDeviceType <> 741 _
-                And nDeviceType <> 742 _
-                And nDeviceType <> 890 _
-                And nDeviceType <> 1058 _
-                And nDeviceType <> 1228 Then
+            If nDeviceType <> DEVICE_TYPE_PHANTOM _
+                And nDeviceType <> DEVICE_TYPE_IP_KEYSET _
+                And nDeviceType <> DEVICE_TYPE_IP_SINGLE_LINE _
+                And nDeviceType <> DEVICE_TYPE_IP_SOFTPHONE _
+                And nDeviceType <> DEVICE_TYPE_ELDERIX_IP_ENDPOINT _
+                And nDeviceType <> DEVICE_TYPE_UCA_SOFTPHONE Then
                 nBoardId = arrTaskData(i, nFirstCol + 2)
                 nPortId = arrTaskData(i, nFirstCol + 3)
                 nCircuit = arrTaskData(i, nFirstCol + 4)
@@ -130,15 +130,15 @@ DBAccessErr:
             objAddStn.Add(dbDatabase, nNewKeysetId, nDeviceType)
             ' Every station type gets a StationsVolatile row, whatever branch follows.
             objAddStnVol.Add(dbDatabase, "StationsVolatile", nNewKeysetId)
-            If nDeviceType = 119 Or nDeviceType = 741 _
-                Or nDeviceType = 1228 Or nDeviceType = 890 _
-                Or nDeviceType = 1058 Then
+            If nDeviceType = DEVICE_TYPE_KEYSET Or nDeviceType = DEVICE_TYPE_IP_KEYSET _
+                Or nDeviceType = DEVICE_TYPE_UCA_SOFTPHONE Or nDeviceType = DEVICE_TYPE_IP_SOFTPHONE _
+                Or nDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT Then
                 objAddKeyset.Add(dbDatabase, "Keysets", nNewKeysetId)
                 objAddSPK.AddAll(True, nNewKeysetId)
                 objAddAuto.Add(dbDatabase, "UserExtensionListExtensions", nAutoKeysetId, nNewKeysetId)
                 ' For type 890, handsfree is turned off and both key map ids are set to 0 after
                 ' the keyset row and keys are created.
-                If nDeviceType = 890 Then
+                If nDeviceType = DEVICE_TYPE_IP_SOFTPHONE Then
                     Dim strSQL As String
                     strSQL = "UPDATE Keysets SET [handsfree_flag] = no"
                     strSQL = strSQL & " WHERE [device_id] = " & nNewKeysetId & ";"
@@ -151,7 +151,7 @@ DBAccessErr:
                     strSQL = strSQL & " WHERE [device_id] = " & nNewKeysetId & ";"
                     dbDatabase.Execute(strSQL)
 
-                ElseIf nDeviceType = 1058 Or nDeviceType = 1228 Then
+                ElseIf nDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT Or nDeviceType = DEVICE_TYPE_UCA_SOFTPHONE Then
                     Dim strSQL As String
                     strSQL = "UPDATE Keysets SET [ic_volume] = 2052"
                     strSQL = strSQL & " WHERE [device_id] = " & nNewKeysetId & ";"
@@ -181,34 +181,34 @@ DBAccessErr:
                     strSQL = strSQL & " WHERE [device_id] = " & nNewKeysetId & ";"
                     dbDatabase.Execute(strSQL)
                 End If
-            ElseIf nDeviceType = 801 Then
+            ElseIf nDeviceType = DEVICE_TYPE_SIP_KEYSET Then
                 objAddKeyset.Add(dbDatabase, "Keysets", nNewKeysetId)
                 objAddSingleline.Add(dbDatabase, "SIPKeyset", nNewKeysetId)
                 objAddSPK.AddAll(True, nNewKeysetId)
                 objAddAuto.Add(dbDatabase, "UserExtensionListExtensions", nAutoKeysetId, nNewKeysetId)
-            ElseIf nDeviceType = 120 Or nDeviceType = 742 Then
+            ElseIf nDeviceType = DEVICE_TYPE_SINGLE_LINE Or nDeviceType = DEVICE_TYPE_IP_SINGLE_LINE Then
                 objAddBCh.Add(dbDatabase, "SingleLines", nNewKeysetId)
                 objAddSPK.AddAll(False, nNewKeysetId)
-            ElseIf nDeviceType = 850 Then
+            ElseIf nDeviceType = DEVICE_TYPE_PHANTOM Then
                 objAddKeyset.Add(dbDatabase, "Keysets", nNewKeysetId)
                 objAddSPK.AddAll(True, nNewKeysetId)
-            ElseIf nDeviceType = 578 Then
+            ElseIf nDeviceType = DEVICE_TYPE_BCHANNEL_STATION Then
                 objAddGen.Add(dbDatabase, "BChannelStations", nNewKeysetId)
                 objAddSPK.AddAll(False, nNewKeysetId)
             End If
             ' IP types get an IPDevices and network record with an empty MAC address, which the
             ' convert tasks later fill in.
-            If nDeviceType = 741 _
-                Or nDeviceType = 742 _
-                Or nDeviceType = 801 _
-                Or nDeviceType = 890 _
-                Or nDeviceType = 1058 _
-                Or nDeviceType = 1228 Then
+            If nDeviceType = DEVICE_TYPE_IP_KEYSET _
+                Or nDeviceType = DEVICE_TYPE_IP_SINGLE_LINE _
+                Or nDeviceType = DEVICE_TYPE_SIP_KEYSET _
+                Or nDeviceType = DEVICE_TYPE_IP_SOFTPHONE _
+                Or nDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT _
+                Or nDeviceType = DEVICE_TYPE_UCA_SOFTPHONE Then
                 'add the new ip station record
                 objAddStn.AddIPStation(dbDatabase, nNewKeysetId, "", nDeviceType)
             End If
 
-            If nDeviceType = 119 Then
+            If nDeviceType = DEVICE_TYPE_KEYSET Then
                 Dim nLanguageType As Byte
                 nLanguageType = 3
                 Dim strSQL As String
@@ -219,7 +219,7 @@ DBAccessErr:
 
             ' Looks up the board type using the nBoardId read for this row. Type 1007 boards store
             ' the value on the SingleLines row, and all other boards store it on the Stations row.
-            If nDeviceType = 120 Then
+            If nDeviceType = DEVICE_TYPE_SINGLE_LINE Then
                 Dim qryQueryDef As Microsoft.Office.Interop.Access.Dao.QueryDef
                 qryQueryDef = dbDatabase.QueryDefs("QueryBoardType")
                 qryQueryDef.Parameters(0).Value = nBoardId
@@ -309,12 +309,12 @@ DBAccessErr:
         For i = 0 To UBound(arrTaskData)
             nKeysetId = arrTaskData(i, 0)
             nNewDeviceType = arrTaskData(i, 1)
-            If nNewDeviceType = 119 Then
-                nNewDeviceType = 741
-            ElseIf nNewDeviceType = 890 Then
-                nNewDeviceType = 890
+            If nNewDeviceType = DEVICE_TYPE_KEYSET Then
+                nNewDeviceType = DEVICE_TYPE_IP_KEYSET
+            ElseIf nNewDeviceType = DEVICE_TYPE_IP_SOFTPHONE Then
+                nNewDeviceType = DEVICE_TYPE_IP_SOFTPHONE
             Else
-                nNewDeviceType = 742
+                nNewDeviceType = DEVICE_TYPE_IP_SINGLE_LINE
             End If
 
             strMACAddr = arrTaskData(i, 2)
@@ -344,8 +344,8 @@ DBAccessErr:
             nNewDeviceType = arrTaskData(i, 1)
             ' Only rows whose type is 741 are converted, to 1058. Rows of any other type are left
             ' untouched.
-            If nNewDeviceType = 741 Then
-                nNewDeviceType = 1058
+            If nNewDeviceType = DEVICE_TYPE_IP_KEYSET Then
+                nNewDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT
 
                 strMACAddr = arrTaskData(i, 2)
 
@@ -412,8 +412,8 @@ DBAccessErr:
                 rstQuery.Close()
                 ' nNewDeviceType was already set to 1058 above, so the test compares the attached
                 ' type against that value.
-                If (nNewDeviceType = 741 And nTypeDevice = 1) _
-                    Or (nNewDeviceType = 1058 And nTypeDevice = 3) Then
+                If (nNewDeviceType = DEVICE_TYPE_IP_KEYSET And nTypeDevice = 1) _
+                    Or (nNewDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT And nTypeDevice = 3) Then
                     strSQL = "UPDATE Keysets SET [attached_device_type_id] = 0"
                     strSQL = strSQL & " WHERE [device_id] = " & nKeysetId & ";"
                     dbDatabase.Execute(strSQL)
@@ -493,8 +493,8 @@ DBAccessErr:
             nNewDeviceType = arrTaskData(i, 1)
             ' Type 119 becomes 1058. Unlike ConvertToElderixIPEndpoints, new
             ' IPNetworkConfigurations and IPDevices rows are added here instead of updated.
-            If nNewDeviceType = 119 Then
-                nNewDeviceType = 1058
+            If nNewDeviceType = DEVICE_TYPE_KEYSET Then
+                nNewDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT
                 strMACAddr = arrTaskData(i, 2)
 
                 strSQL = "UPDATE Devices SET [device_type] = " & nNewDeviceType & " WHERE [device_id] = " & nKeysetId & ";"
@@ -514,8 +514,8 @@ DBAccessErr:
                     .Fields("device_id").Value = nKeysetId
                     .Fields("device_mac_address").Value = strMACAddr
                     .Fields("audio_stream_receive_port").Value = 50100
-                    If nNewDeviceType = 1058 _
-                        Or nNewDeviceType = 1228 Then
+                    If nNewDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT _
+                        Or nNewDeviceType = DEVICE_TYPE_UCA_SOFTPHONE Then
                         .Fields("audio_stream_receive_port").Value = 50100
                     End If
                     .Update()
@@ -579,8 +579,8 @@ DBAccessErr:
                     nTypeDevice = rstQuery.Fields("attached_device_type_id").Value
                 End If
                 rstQuery.Close()
-                If (nNewDeviceType = 741 And nTypeDevice = 1) _
-                    Or (nNewDeviceType = 1058 And nTypeDevice = 3) Then
+                If (nNewDeviceType = DEVICE_TYPE_IP_KEYSET And nTypeDevice = 1) _
+                    Or (nNewDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT And nTypeDevice = 3) Then
                     strSQL = "UPDATE Keysets SET [attached_device_type_id] = 0"
                     strSQL = strSQL & " WHERE [device_id] = " & nKeysetId & ";"
                     dbDatabase.Execute(strSQL)

@@ -110,9 +110,9 @@ PROC_ERR:
 
 			' *** Add Generic Table ***
 			adTrunkGroupGenTable.Add(dbDatabase, "TrunkGroups", dDeviceId)
-			If nDeviceType = 129 Then
+			If nDeviceType = DEVICE_TYPE_CO_TRUNK_GROUP Then
 				adTrunkGroup.Add(dbDatabase, "COTrunkGroups", dDeviceId)
-			ElseIf (nDeviceType = 1096) Then
+			ElseIf (nDeviceType = DEVICE_TYPE_SIP_TRUNK_GROUP) Then
 				adTrunkGroup.Add(dbDatabase, "COTrunkGroups", dDeviceId)
 
 				'=======================================================
