@@ -837,7 +837,7 @@ ERROR_ConvertBoardsAndDevices:
 						' No IP configuration is added for these device types.
 					Case Else
 						' For type 119, an attached device type of 1 is cleared to 0.
-						If rstDevice.Fields("device_type").Value = 119 Then
+						If rstDevice.Fields("device_type").Value = DEVICE_TYPE_KEYSET Then
 							strSQL = "SELECT [attached_device_type_id] FROM [Keysets] WHERE [device_id] = " & lDeviceID
 							rstKeysets = m_dbTarget.OpenRecordset(strSQL)
 							If rstKeysets.Fields("attached_device_type_id").Value = 1 Then
@@ -879,8 +879,8 @@ ERROR_ConvertBoardsAndDevices:
 
 				' Only devices converted to type 1058 from another type get these volume and
 				' network defaults.
-				If nNewDeviceType = 1058 _
-				 And nOrigDeviceType <> 1058 Then
+				If nNewDeviceType = DEVICE_TYPE_ELDERIX_IP_ENDPOINT _
+				 And nOrigDeviceType <> DEVICE_TYPE_ELDERIX_IP_ENDPOINT Then
 					' Update volume settings for the converted device.
 					strSQL = "UPDATE Keysets SET [ic_volume] = 2052"
 					strSQL = strSQL & " WHERE [device_id] = " & _
@@ -1105,7 +1105,7 @@ ErrorHandler:
 		' When no type is given, the type, extension, board and port are read from QueryDevices,
 		' and the Devices and PhysicalDevices rows are deleted here. When a caller passes a type,
 		' that lookup is skipped and arrExtensions stays empty.
-		If nDeviceType = 0 Then
+		If nDeviceType = DEVICE_TYPE_NONE Then
 
 			strSQL = "SELECT * FROM [QueryDevices] WHERE [device_id] = " & CStr(lDeviceID)
 			rstDevice = m_dbTarget.OpenRecordset(strSQL)
@@ -1181,7 +1181,7 @@ ErrorHandler:
 			 781, 802
 				' Endpoints attached to this gateway are removed before the gateway's own rows.
 				' The endpoint device ID is read from the first column of MGCPEndpoints.
-				If nDeviceType = 780 Then
+				If nDeviceType = DEVICE_TYPE_MGCP_GATEWAY_AND_ENDPOINT Then
 					' Remove the endpoints attached to this gateway.
 					strSQL = "SELECT * FROM [MGCPEndpoints] WHERE [mgcp_gateway_device_id] = " & CStr(lDeviceID)
 					rstDevice = m_dbTarget.OpenRecordset(strSQL)

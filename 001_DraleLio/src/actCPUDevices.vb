@@ -46,7 +46,7 @@ Class actCPUDevices
             End If
             rsDevs.AddNew()
             rsDevs.Fields("extension").Value = strStationExt
-            rsDevs.Fields("device_type").Value = 721
+            rsDevs.Fields("device_type").Value = DEVICE_TYPE_MODEM
             rsDevs.Fields("node_id").Value = m_nLocalNodeID
             ' device_id is read between AddNew and Update. After Update, the current record is no
             ' longer the new row.
@@ -126,7 +126,7 @@ Class actCPUDevices
         ' Now add the one CPU IP Port Device
         rsDevs.AddNew()
         rsDevs.Fields("extension").Value = "PP170"
-        rsDevs.Fields("device_type").Value = 722
+        rsDevs.Fields("device_type").Value = DEVICE_TYPE_IP_PORT
         rsDevs.Fields("Description").Value = "CS-5000 IP Port"
         rsDevs.Fields("node_id").Value = m_nLocalNodeID
 

@@ -235,7 +235,7 @@ Partial Friend Class frConfigure
                     ' devices go to the IP folder until it holds the maximum number of IP voice
                     ' channels.
                     Case 845, 693  '2.8 keyset in 4-slot SLM-6 to allow device transfer
-                        If nDeviceType = 695 Then
+                        If nDeviceType = DEVICE_TYPE_IP_CONNECTION Then
                             strKey = KEY_EXCLUDED
                         ElseIf MetaDatabase.GetMaxIPVoiceChannels() = m_nodIPDevices.Nodes.Count Then
                             strKey = KEY_UNUSED_IP_DEVICES

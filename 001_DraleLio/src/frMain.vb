@@ -400,7 +400,7 @@ Exit Sub
         rsTemp = m_dbTarget.OpenRecordset("Devices")
         rsTemp.AddNew()
         rsTemp.Fields("extension").Value = strSQL
-        rsTemp.Fields("device_type").Value = 149
+        rsTemp.Fields("device_type").Value = DEVICE_TYPE_FEATURE_CODE
         rsTemp.Fields("node_id").Value = m_nLocalNodeID
         ' DAO assigns the AutoNumber at AddNew, so the new ID is read before Update. After Update
         ' the current record is no longer the new row.
