@@ -3,7 +3,7 @@ Imports DBAccessServer_6_3_9
 Imports DBAccessServer_6_3_9.Common
 
 ''' <summary>
-''' Job 10: reference data through DBServer.DoTask, as the caller runs each task; deletes also clear
+''' Reference data through DBServer.DoTask, as the caller runs each task; deletes also clear
 ''' the references their cleanup rules name.
 ''' </summary>
 Public Class ReferenceDataTests
@@ -266,7 +266,7 @@ Public Class ReferenceDataTests
     Private Const ROUTE_SET_ORDER As String = "SELECT group_concat(tag || [order], ' ') FROM (SELECT * FROM SIPRouteSets ORDER BY device_id, [order])"
 
     <Fact>
-    Public Sub TrunkDescriptionReorderMovesTheEntryAtTheNewPositionToTheOld()
+    Public Sub TrunkDescriptionReorderMovesTheEntryAtTheOldPositionToTheNew()
         Dim strDb = NewDatabase(, ROUTE_SETS)
 
         TaskSucceeds(strDb, AcsTaskId.kTaskGetTrunkDescription, 1022, New Object(,) {{7, 0, 2}, {7, 3, 1}, {8, 0, 1}})
