@@ -106,8 +106,8 @@ Friend Class delta61351
         dbRs.Close()
         frController.IncrementProgress()
 
-        ' For each username, only the highest password_id is kept. Example: rows 4, 7 and 9 for
-        ' one login remove 4 and 7, and 9 stays.
+        ' For each username, only the highest password_id is kept. Example: of rows 4, 7 and 9 for
+        ' one login, 4 and 7 are removed and 9 stays.
         dbSQL4 = "SELECT DISTINCT username_6_0_plus FROM PasswordsSystem WHERE password_id NOT IN (SELECT max(password_id) FROM PasswordsSystem GROUP BY username_6_0_plus)"
         dbRs = dbTgt.OpenRecordset(dbSQL4)
         Do While Not dbRs.EOF
