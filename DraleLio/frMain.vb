@@ -374,12 +374,13 @@ Exit Sub
                 strExtension = strExt
                 rsDevices.MoveLast()
                 ' Each shorter prefix is searched in turn. For "123" the searches are "123", "12"
-                ' and "1", and the flag keeps the result of the last one.
+                ' and "1", and the first one found makes the extension unusable.
                 Do While Len(strExtension)
                     rsDevices.MoveFirst()
                     rsDevices.FindFirst("extension = '" & Replace(strExtension, "'", "''") & "'")
                     strExtension = Strings.Left(strExtension, Len(strExtension) - 1)
                     bValidNumber = rsDevices.NoMatch
+                    If Not bValidNumber Then Exit Do
                 Loop
             End If
         Else

@@ -51,8 +51,11 @@ Module modExtension
             ' rsSource holds existing extensions that start with the candidate, so any row there
             ' means a conflict. If there are none, the candidate and each shorter leading part of
             ' it are looked up. An exact match means an existing extension is a prefix of the
-            ' candidate, and strSelectEx is left at that conflicting prefix.
-            If rsSource.EOF Then
+            ' candidate, and strSelectEx is left at that conflicting prefix. With no device in the
+            ' e-space there is nothing to look up, and the candidate fits.
+            If rsSource.EOF And rsTarget.EOF Then
+                bOK = True
+            ElseIf rsSource.EOF Then
                 rsTarget.MoveLast()
                 While Len(strSelectEx) <> 0
                     rsTarget.MoveFirst()

@@ -241,6 +241,18 @@ Public Class ElderixConversionTests
     End Sub
 
     <Fact>
+    Public Sub NewDevicesTakeAnExtensionThatClashesWithNone()
+        ' No device left in the modem's e-space, and a mailbox at 34, the start of feature codes
+        ' 342 to 348 that the deltas add.
+        Dim strSite As String = ConversionTests.NewSource("elderix.sql", "UPDATE Devices SET extension = '34' WHERE extension = '7000';" &
+            " DELETE FROM Devices WHERE device_type IN (129, 131, 133, 138, 741, 1107); DELETE FROM Stations WHERE device_id IN (11, 29, 30)")
+        Dim frames As List(Of String) = Convert(strSite, Sub(s) Exit Sub)   ' every card left in the Elderix view
+        Assert.Equal("DONE ", frames.Last())
+        Assert.Equal("721", Scalar(strSite, "SELECT device_type FROM Devices WHERE extension = '1500'"))
+        Assert.Equal("0|5", Scalar(strSite, "SELECT (SELECT count(*) FROM Devices WHERE extension LIKE '34_'), (SELECT count(*) FROM Devices WHERE extension LIKE 'P#%')"))
+    End Sub
+
+    <Fact>
     Public Sub CancelEndsWithExitAndHelpNeedsShell32()
         Dim frames As List(Of String) = Convert(ConversionTests.NewSource("elderix.sql"),
             Sub(s)
