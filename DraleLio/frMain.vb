@@ -921,11 +921,13 @@ Exit Sub
 
         On Error GoTo PROC_ERR_LOGFILE
 
-        ' If the log file cannot be created, PROC_ERR_LOGFILE clears m_strLogFile and resumes, and
-        ' the conversion runs without a log. Every log write checks m_strLogFile for that reason.
+        ' If the log file cannot be created, PROC_ERR_LOGFILE clears m_strLogFile and resumes past
+        ' these lines, and the conversion runs without a log. Every log write checks m_strLogFile
+        ' for that reason.
         System.IO.Directory.CreateDirectory(Path.GetDirectoryName(m_strTempLogFile))
         m_ioLogFile = My.Computer.FileSystem.OpenTextFileWriter(m_strTempLogFile, False, System.Text.Encoding.Default)
         m_strLogFile = m_strTempLogFile
+PROC_EXIT_LOGFILE:
 
         On Error Resume Next
 
@@ -1258,9 +1260,8 @@ DBCopyRestore:
 PROC_ERR_LOGFILE:
         MsgBox("There was a problem opening the log file (ERROR " & Err.Number & "):" & vbCrLf & "Log file name is """ & m_strLogFile & """" & vbCrLf & Err.Description & vbCrLf & vbCrLf & "Conversion results will not be logged.", MsgBoxStyle.Critical, "Log File Error")
         m_strLogFile = ""
-        ' Resume Next continues at the statement after the failing one, so the conversion goes on
-        ' without a log.
-        Resume Next
+        ' The conversion goes on without a log.
+        Resume PROC_EXIT_LOGFILE
 
 DBError:
         MsgBox("Could not finish copy of converted database over original: " & Err.Description)

@@ -50,8 +50,8 @@ Public Class ConversionTests
         Return strSite
     End Function
 
-    Friend Shared Function Convert(ByVal strSite As String, Optional ByVal strHardware As String = "0", Optional ByVal onLine As Action(Of String) = Nothing) As List(Of String)
-        Dim strLog As String = Path.Combine(Path.GetDirectoryName(strSite), "convert.log")
+    Friend Shared Function Convert(ByVal strSite As String, Optional ByVal strHardware As String = "0", Optional ByVal onLine As Action(Of String) = Nothing, Optional ByVal strLog As String = Nothing) As List(Of String)
+        If strLog Is Nothing Then strLog = Path.Combine(Path.GetDirectoryName(strSite), "convert.log")
         ' Each conversion has a pipe of its own, so one left running by a failed test blocks no other.
         Return StandIn("convert t" & Guid.NewGuid().ToString("N") & " " & strSite & " " & Target & " " & strHardware & " " & strLog & " Verbose", onLine)
     End Function
@@ -139,6 +139,18 @@ Public Class ConversionTests
         Execute(strSite, "UPDATE VersionDatabase SET major_version = 7")
         Assert.Equal("EXCEPTION This program can only perform database upgrades. To convert from 7.0.2.20 to 6.3.9.0 is invalid.", Convert(strSite).Last())
         Assert.Equal("7", Scalar(strSite, "SELECT major_version FROM VersionDatabase"))
+    End Sub
+
+    <Fact>
+    Public Sub ALogFileThatCannotBeCreatedIsReportedOnceAndTheConversionGoesOnWithoutIt()
+        Dim strSite As String = NewSource()
+        ' The log's folder would be inside the site file.
+        Dim conversion = Threading.Tasks.Task.Run(Function() Convert(strSite, strLog:=Path.Combine(strSite, "convert.log")))
+        Dim strBox As String = Run("timeout", "60 xdotool search --sync --onlyvisible --name ""Log File Error""").Split(ControlChars.Lf)(0)
+        Run("xdotool", "key --window " & strBox & " Return")
+        Assert.True(conversion.Wait(TimeSpan.FromMinutes(3)), "the conversion did not end")
+        Assert.Equal("DONE ", conversion.Result.Last())
+        Assert.Equal("1|Color", Scalar(strSite, "SELECT * FROM StringTable"))
     End Sub
 
     <Fact>
