@@ -1340,9 +1340,9 @@ DBError:
 
             strFP = IIf(m_nCountry = 0, "QueryFlavorUS_CClass", IIf(m_nCountry = 1, "QueryFlavorUK_CClass", "QueryFlavorUS_CClass"))
 
-            ' The copy is opened exclusively, so its tables can be read only through the IN clause
-            ' below once it is closed.
-            dbFP = DAODBEngine_definst.OpenDatabase(strFlavorPackage, True)
+            ' The copy is opened shared, because its tables are read through the IN clause below
+            ' while it is open.
+            dbFP = DAODBEngine_definst.OpenDatabase(strFlavorPackage, False)
             rsFP = dbFP.OpenRecordset(strFP)
 
             pbOperation.Value = 0
