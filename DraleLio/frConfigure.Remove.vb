@@ -252,7 +252,7 @@ Partial Friend Class frConfigure
 
     End Function
 
-    Private Sub RemoveDeviceFromIT5K(ByRef nodDevice As System.Windows.Forms.TreeNode, Optional ByRef strNodeKey As String = "", Optional ByRef strElderixSlot As String = "")
+    Private Sub RemoveDeviceFromIT5K(ByRef nodDevice As System.Windows.Forms.TreeNode, Optional ByVal strNodeKey As String = "", Optional ByRef strElderixSlot As String = "")
 
         'Remove devices from tvIT5K treeview and place in
 
@@ -261,9 +261,8 @@ Partial Friend Class frConfigure
 
         On Error GoTo RemoveDeviceFromIT5K_Error
 
-        ' strNodeKey is ByRef, so once it is set to KEY_EXCLUDED the caller's variable keeps that
-        ' value for its later calls. A device whose tag does not start with the slot goes under
-        ' the root excluded node.
+        ' A device whose tag does not start with the slot goes under the root excluded node. The
+        ' caller's key is kept for its other devices.
         If strNodeKey = "" Or (strElderixSlot <> "" And Microsoft.VisualBasic.Left(CStr(nodDevice.Tag), 2) <> strElderixSlot) Then
             strNodeKey = KEY_EXCLUDED
         End If
